@@ -29,12 +29,25 @@ Namespace Autodesk.AutoCAD.Runtime
         End Sub
     End Class
 
+    <Flags>
+    Public Enum CommandFlags
+        Modal = 0
+        Transparent = 1
+        UsePickSet = 2
+        Redraw = 4
+        Session = &H200000
+    End Enum
+
     <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
     Public Class CommandMethodAttribute
         Inherits Attribute
         Public ReadOnly Property GlobalName As String
+        Public ReadOnly Property Flags As CommandFlags
         Public Sub New(globalName As String)
             Me.GlobalName = globalName
+        End Sub
+        Public Sub New(globalName As String, flags As CommandFlags)
+            Me.GlobalName = globalName : Me.Flags = flags
         End Sub
     End Class
 
