@@ -42,7 +42,7 @@ Friend Class frmCorridorElevations
         bLoaded = False
         lstCorridor.Items().Clear()
         oList1 = lstCorridor
-        fFillCorridorComboList(oList1)
+        Civil3DApp.fFillCorridorComboList(oList1)
         lstCorridor = oList1
         fillLinkCodes()
         fillSubAssNames()
@@ -57,8 +57,8 @@ Friend Class frmCorridorElevations
         Inc_comboLinkCodes.Items().Clear()
         Exc_comboLinkCodes.Items().Clear()
 
-        fCorridorLinksCodes(Inc_comboLinkCodes)
-        fCorridorLinksCodes(Exc_comboLinkCodes)
+        Civil3DApp.fCorridorLinksCodes(Inc_comboLinkCodes)
+        Civil3DApp.fCorridorLinksCodes(Exc_comboLinkCodes)
         Exc_comboLinkCodes.Items.Add("<None>")
 
         Dim idx As Integer
@@ -264,7 +264,7 @@ Friend Class frmCorridorElevations
                                 ' station-offset-elevation point). With no calculated points this
                                 ' is 0/0, NaN, and the loop below does not run.
                                 For i As Integer = 0 To oLink1.CalculatedPoints.Count - 1
-                                    MiddleDist = MiddleDist + oLink1.CalculatedPoints.Item(i).StationOffsetElevationToBaseline.Coordinate(1)
+                                    MiddleDist = MiddleDist + oLink1.CalculatedPoints.Item(i).StationOffsetElevationToBaseline.Y
                                 Next i
                                 MiddleDist = MiddleDist / oLink1.CalculatedPoints.Count
 
@@ -279,7 +279,7 @@ Friend Class frmCorridorElevations
                                     ' the link it belongs to: a link lying right of the baseline
                                     ' gives +0.000001 and the right-hand pass, a left link gives
                                     ' -0.000001 and the left-hand pass.
-                                    If oBasePT.Coordinate(1) > MiddleDist Then
+                                    If oBasePT.Y > MiddleDist Then
                                         oBasePT = New Point3d(oBasePT.X, oBasePT.Y - (0.000001), oBasePT.Z)
                                     Else
                                         oBasePT = New Point3d(oBasePT.X, oBasePT.Y + (0.000001), oBasePT.Z)
@@ -543,16 +543,16 @@ Friend Class frmCorridorElevations
     Private Sub fillSubAssNames()
         Inc_ListSubAss.Items.Clear()
         ' False matches the checkbox's unchecked default.
-        fSubAssembliesNames(Inc_ListSubAss, False)
+        Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, False)
     End Sub
 
     Private Sub chkSubFullNames_CheckedChanged(sender As Object, e As EventArgs) Handles chkSubFullNames.CheckedChanged
         If bLoaded = True Then
             Inc_ListSubAss.Items.Clear()
             If chkSubFullNames.Checked = True Then
-                fSubAssembliesNames(Inc_ListSubAss, True)
+                Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, True)
             Else
-                fSubAssembliesNames(Inc_ListSubAss, False)
+                Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, False)
             End If
         End If
     End Sub
