@@ -264,7 +264,7 @@ Friend Class frmCorridorElevations
                                 ' station-offset-elevation point). With no calculated points this
                                 ' is 0/0, NaN, and the loop below does not run.
                                 For i As Integer = 0 To oLink1.CalculatedPoints.Count - 1
-                                    MiddleDist = MiddleDist + oLink1.CalculatedPoints.Item(i).StationOffsetElevationToBaseline.Y
+                                    MiddleDist = MiddleDist + oLink1.CalculatedPoints.Item(i).StationOffsetElevationToBaseline.Coordinate(1)
                                 Next i
                                 MiddleDist = MiddleDist / oLink1.CalculatedPoints.Count
 
@@ -279,7 +279,7 @@ Friend Class frmCorridorElevations
                                     ' the link it belongs to: a link lying right of the baseline
                                     ' gives +0.000001 and the right-hand pass, a left link gives
                                     ' -0.000001 and the left-hand pass.
-                                    If oBasePT.Y > MiddleDist Then
+                                    If oBasePT.Coordinate(1) > MiddleDist Then
                                         oBasePT = New Point3d(oBasePT.X, oBasePT.Y - (0.000001), oBasePT.Z)
                                     Else
                                         oBasePT = New Point3d(oBasePT.X, oBasePT.Y + (0.000001), oBasePT.Z)

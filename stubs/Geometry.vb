@@ -107,6 +107,12 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Function ToArray() As Double()
             Return {X, Y, Z}
         End Function
+        ''' <summary>Coordinate by index: 0 X, 1 Y, 2 Z.</summary>
+        Public ReadOnly Property Coordinate(index As Integer) As Double
+            Get
+                Return ToArray()(index)
+            End Get
+        End Property
         Public Function Convert2d(plane As Plane) As Point2d
             Return New Point2d(X, Y)
         End Function
