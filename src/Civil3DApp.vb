@@ -566,6 +566,19 @@ Public Class Civil3DApp
     End Sub
 
     ''' <summary>
+    ''' Fills the combo with the surface names as FillSurfaceNamesCB does, keeping only surfaces of
+    ''' the given type (Tin keeps TinSurface); a negative type keeps them all.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesCombo(ByVal combo As ComboBox, ByVal sType As SurfaceType)
+        FillSurfaceNamesCB(combo)
+        If sType < 0 Then Exit Sub
+        For i As Integer = combo.Items.Count - 1 To 0 Step -1
+            If fOpenSurface(combo.Items(i)).GetType.Name <> sType.ToString & "Surface" Then combo.Items.RemoveAt(i)
+        Next
+        combo.SelectedIndex = If(combo.Items.Count > 0, 0, -1)
+    End Sub
+
+    ''' <summary>
     ''' Appends alignment names to alst without clearing it, so entries already in the list are
     ''' kept.
     ''' </summary>

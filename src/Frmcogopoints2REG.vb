@@ -90,9 +90,9 @@ Friend Class frmCogoPoints2REG
                                 If bGood Then
                                     Dim nm As String
                                     nm = cp.PointNumber.ToString
-                                    ' Numbers longer than three digits keep three characters
-                                    ' starting at position Len - 3, so 12345 becomes 234.
-                                    If Len(nm) > 3 Then nm = Mid(nm, Len(nm) - 3, 3)
+                                    ' Numbers longer than three digits keep their last three
+                                    ' characters, so 12345 becomes 345.
+                                    If Len(nm) > 3 Then nm = Mid(nm, Len(nm) - 2, 3)
                                     Dim sS As String
                                     ' Each line is the number field, five spaces, X and Y with the
                                     ' coordinate format, then Z with the elevation format. Both

@@ -1,5 +1,6 @@
 ' Stand-in for the CAD host's geometry types (Autodesk.AutoCAD.Geometry): plain value types
 ' that compute for real. Only the members that the plug-in calls are written.
+Imports Autodesk.AutoCAD.Geometry
 Namespace Autodesk.AutoCAD.Geometry
 
     Public Class Tolerance
@@ -360,6 +361,10 @@ Namespace Autodesk.AutoCAD.Geometry
         Inherits System.Collections.ObjectModel.Collection(Of Double)
     End Class
 
+End Namespace
+
+' The host keeps its extents among the database services.
+Namespace Autodesk.AutoCAD.DatabaseServices
     Public Structure Extents3d
         Public ReadOnly Property MinPoint As Point3d
         Public ReadOnly Property MaxPoint As Point3d

@@ -68,7 +68,7 @@ Namespace Autodesk.Civil.DatabaseServices
     End Class
 
     ''' <summary>A named group of points: numbers listed or taken by raw description (wildcards), or all points.</summary>
-    Public Class PointGroup
+    Partial Public Class PointGroup
         Inherits DBObject
         Public Property Name As String = ""
         Public Property IncludeAll As Boolean

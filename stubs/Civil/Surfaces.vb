@@ -57,7 +57,7 @@ Namespace Autodesk.Civil.DatabaseServices
         End Sub
     End Class
 
-    Public Class SurfaceBreaklinesDefinition
+    Partial Public Class SurfaceBreaklinesDefinition
         Private ReadOnly surface As TinSurface
         Friend Sub New(s As TinSurface)
             surface = s
@@ -123,7 +123,7 @@ Namespace Autodesk.Civil.DatabaseServices
     End Class
 
     ''' <summary>One triangle of a TIN, counter-clockwise.</summary>
-    Public Class TinSurfaceTriangle
+    Partial Public Class TinSurfaceTriangle
         Public ReadOnly Property Vertex1 As TinSurfaceVertex
         Public ReadOnly Property Vertex2 As TinSurfaceVertex
         Public ReadOnly Property Vertex3 As TinSurfaceVertex
@@ -148,7 +148,7 @@ Namespace Autodesk.Civil.DatabaseServices
         End Function
     End Class
 
-    Public Class TinSurfaceVertex
+    Partial Public Class TinSurfaceVertex
         Public ReadOnly Property Location As Point3d
         Friend Sub New(p As Point3d)
             Location = p
