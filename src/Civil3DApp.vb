@@ -575,7 +575,7 @@ Public Class Civil3DApp
         For i As Integer = combo.Items.Count - 1 To 0 Step -1
             If fOpenSurface(combo.Items(i)).GetType.Name <> sType.ToString & "Surface" Then combo.Items.RemoveAt(i)
         Next
-        combo.SelectedIndex = If(combo.Items.Count > 0, 0, -1)
+        If combo.Items.Count > 0 Then combo.SelectedIndex = 0 Else combo.Text = ""
     End Sub
 
     ''' <summary>

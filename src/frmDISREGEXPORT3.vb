@@ -241,6 +241,8 @@ Public Class frmDISREGEXPORT3
                     End Try
                 End If
 
+                ' Polylines set no point above; they go to the DIS file only.
+                If TypeOf dbObj Is Curve Then bInUse = False
                 If bInUse Then
                     ' A point is dropped only when the box is checked and Z equals 0 exactly.
                     If Not (chkZeroIgnore.Checked And z = 0) Then
