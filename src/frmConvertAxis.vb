@@ -62,7 +62,7 @@ Friend Class frmConvertAxis
 	''' <summary>
 	''' Layer and manual modes are exclusive; leaving layer mode clears the layer filter.
 	''' </summary>
-	Private Sub CheckOptions()
+	Private Sub CheckOptions() Handles Optlayer.CheckedChanged, optman.CheckedChanged
 		If Me.Optlayer.Checked = True Then
 			Me.ComboSourseLayer.Enabled = True
 			Me.Command3.Enabled = False
@@ -92,7 +92,7 @@ Friend Class frmConvertAxis
 	
 	Private Sub fmake()
 		
-		Dim opts As Autodesk.Civil.DatabaseServices.PolylineOptions
+		Dim opts As New Autodesk.Civil.DatabaseServices.PolylineOptions
 		Try
 			Dim azt As Autodesk.AutoCAD.DatabaseServices.Transaction = Nothing
 			Dim Direct As Boolean = False

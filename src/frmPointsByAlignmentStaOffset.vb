@@ -54,8 +54,7 @@ Public Class frmPointsByAlignmentStaOffset
         pb1.Maximum = oCSV.height / 1000
 
         Dim dr As DataRow
-        ' height is used as the last row index, inclusive.
-        For i = 0 To oCSV.height
+        For i = 0 To oCSV.height - 1
             Err.Clear()
             dr = nDT.NewRow
             dr.ItemArray = oCSV.RowArray(i)
@@ -110,12 +109,12 @@ Public Class frmPointsByAlignmentStaOffset
             oali = Civil3DApp.fReadAlignment(Me.ComboAlignment.Text, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             If oali IsNot Nothing Then
                 Dim dis, os, el As Double
-                For i = 0 To oCSV.height
+                For i = 0 To oCSV.height - 1
                     Err.Clear()
                     ' -999 marks an unparsed field, so a real value of -999 is also skipped.
                     dis = -999
                     Try
-                        dis = CDbl(oCSV.Item(i, 0))
+                        dis = CDbl(oCSV.cell(i, 0))
                     Catch ex As ArgumentException
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
                         dis = -999
@@ -123,13 +122,13 @@ Public Class frmPointsByAlignmentStaOffset
                     os = -999 : el = -999
                     For n = 1 To oCSV.colls - 1 Step 2
                         Try
-                            os = CDbl(oCSV.Item(i, n))
+                            os = CDbl(oCSV.cell(i, n))
                         Catch ex As ArgumentException
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
                             os = -999
                         End Try
                         Try
-                            el = CDbl(oCSV.Item(i, n + 1))
+                            el = CDbl(oCSV.cell(i, n + 1))
                         Catch ex As ArgumentException
                         Catch ex As Autodesk.AutoCAD.Runtime.Exception
                             el = -999

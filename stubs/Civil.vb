@@ -114,7 +114,7 @@ Namespace Autodesk.Civil.Settings
         Public ReadOnly Property Alignment As New StyleSetting("Standard")
         Public ReadOnly Property AlignmentLabelSet As New StyleSetting("Standard")
     End Class
-    Public Class SettingsAlignment
+    Partial Public Class SettingsAlignment
         Public ReadOnly Property Styles As New AlignmentStyleSettings
     End Class
 
