@@ -7,7 +7,7 @@ Public Class Issue6Tests
     Inherits DrawingTest
 
     Private ReadOnly Messages As New List(Of String)
-    Private ReadOnly SaveAs As New Queue(Of String)
+    Private ReadOnly FileNames As New Queue(Of String)
     ''' <summary>120° into the half circle, where the alignment runs at 120° from the X axis.</summary>
     Private Shared ReadOnly SArc As Double = 100 + 50 * 2 * Math.PI / 3
 
@@ -59,7 +59,7 @@ Public Class Issue6Tests
             If text IsNot Nothing Then Messages.Add(CStr(text.GetValue(w))) : w.Close() : Return
             Dim fd = TryCast(w.GetType().GetField("owner", bf)?.GetValue(w), FileDialog)
             If fd IsNot Nothing Then
-                DirectCast(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = SaveAs.Dequeue()
+                DirectCast(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = FileNames.Dequeue()
                 DirectCast(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
                 Return
             End If
@@ -73,8 +73,8 @@ Public Class Issue6Tests
         Drive(New frmPointsByAlignmentStaOffset, Sub(w)
                                                      w.cmdOK.PerformClick()
                                                      Assert.Equal({"Select Distance,Offset,Elevation File first"}, Messages)
-                                                     w.txtCSV.Text = csv
-                                                     w.Button1.PerformClick()
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
                                                      Assert.Equal(2, w.DataGridView1.RowCount)
                                                      w.cmdOK.PerformClick()
                                                  End Sub)
@@ -100,7 +100,7 @@ Public Class Issue6Tests
         AddPoint(New Point2d(-20, 0), 1)  ' before the start: placed nowhere
         AddGroupOfAll("ALL")
         Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.txt")
-        File.Delete(outFile) : SaveAs.Enqueue(outFile)
+        File.Delete(outFile) : FileNames.Enqueue(outFile)
         Dim rows As New List(Of String)
         Drive(New frmPoints_LS_Offs, Sub(w)
                                          w.Button1.PerformClick()
@@ -123,7 +123,7 @@ Public Class Issue6Tests
         AddPoint(New Point2d(60, 2.5), 5)
         AddGroupOfAll("ALL")
         Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.reg")
-        File.Delete(outFile) : SaveAs.Enqueue(outFile)
+        File.Delete(outFile) : FileNames.Enqueue(outFile)
         Drive(New frmPoints_LS_Offs, Sub(w)
                                          Assert.False(w.cmdExport.Enabled)
                                          w.txtPrecision.Text = "0.000"
