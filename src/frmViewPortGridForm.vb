@@ -140,7 +140,7 @@ Friend Class frmViewPortGridForm
     Private Sub ChkGridSym_CheckedChanged( _
           ByVal sender As System.Object, _
           ByVal e As System.EventArgs _
-          )
+          ) Handles ChkGridSym.CheckedChanged
 
         ' Each of these two handlers sets the other box to the opposite state, so lines and
         ' symbols are never both on or both off.
@@ -155,7 +155,7 @@ Friend Class frmViewPortGridForm
     Private Sub ChkGridLines_CheckedChanged( _
           ByVal sender As System.Object, _
           ByVal e As System.EventArgs _
-          )
+          ) Handles ChkGridLines.CheckedChanged
 
         If ChkGridLines.Checked Then
             ChkGridSym.Checked = False

@@ -297,7 +297,7 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Function
     End Class
 
-    Public Class Editor
+    Partial Public Class Editor
         Private ReadOnly document As ApplicationServices.Document
         Private implied As ObjectId()
         Friend Sub New(d As ApplicationServices.Document)
@@ -420,7 +420,7 @@ Namespace Autodesk.AutoCAD.EditorInput
             Return SelectAll(Nothing)
         End Function
         Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
-            Return Selected(Accepted(SpaceEntities(), filter))
+            Return Selected(Accepted(LayoutEntities(), filter))
         End Function
         ''' <summary>Entities whose extents touch the window between the two corners.</summary>
         Public Function SelectCrossingWindow(p1 As Point3d, p2 As Point3d) As PromptSelectionResult

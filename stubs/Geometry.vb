@@ -8,13 +8,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public ReadOnly Property EqualVector As Double = 0.000000000001
     End Class
 
-    Public Enum Intersect
-        OnBothOperands = 0
-        ExtendThis = 1
-        ExtendArgument = 2
-        ExtendBoth = 3
-    End Enum
-
     Public Structure Point2d
         Public ReadOnly X As Double
         Public ReadOnly Y As Double
@@ -140,7 +133,7 @@ Namespace Autodesk.AutoCAD.Geometry
         End Function
     End Structure
 
-    Public Structure Vector3d
+    Partial Public Structure Vector3d
         Public ReadOnly X As Double
         Public ReadOnly Y As Double
         Public ReadOnly Z As Double
@@ -232,7 +225,7 @@ Namespace Autodesk.AutoCAD.Geometry
     End Structure
 
     ''' <summary>Affine transform held as a 4x4 row-major array.</summary>
-    Public Structure Matrix3d
+    Partial Public Structure Matrix3d
         Private m As Double(,)
         Private Sub New(v As Double(,))
             m = v
