@@ -98,12 +98,10 @@ Public Class Issue10Tests
         Assert.Equal(6, ReadLabels(vp1, xs, ys))
         Assert.Equal({184200.0, 184200, 184400, 184400}, xs.OrderBy(Function(v) v))
         Assert.Equal({665400.0, 665400}, ys)
-        For Each vp In {vp2}
-            ReadLabels(vp, xs, ys)
-            Assert.Equal(GridValues(vp, 400, True).SelectMany(Function(v) {v, v}), xs.OrderBy(Function(v) v))
-            Assert.Equal(GridValues(vp, 400, False).SelectMany(Function(v) {v, v}), ys.OrderBy(Function(v) v))
-            Assert.True(xs.Count >= 4 AndAlso ys.Count >= 4)
-        Next
+        ReadLabels(vp2, xs, ys)
+        Assert.Equal(GridValues(vp2, 400, True).SelectMany(Function(v) {v, v}), xs.OrderBy(Function(v) v))
+        Assert.Equal(GridValues(vp2, 400, False).SelectMany(Function(v) {v, v}), ys.OrderBy(Function(v) v))
+        Assert.True(xs.Count >= 4 AndAlso ys.Count >= 4)
 
         ' The frame lies 5 text heights outside the viewport; markers sit on the grid crossings.
         Dim frame = Tagged(Of Polyline2d)(vp1).Single().GeometricExtents
