@@ -83,14 +83,6 @@ Namespace Autodesk.Civil.DatabaseServices
                 acc += l
             Next
         End Sub
-        ''' <summary>Direction of travel (radians from the X axis) at a station.</summary>
-        Friend Function DirectionAt(station As Double) As Double
-            Dim x0, y0, x1, y1 As Double
-            PointLocation(station, 0, x0, y0)
-            PointLocation(station, 1, x1, y1)
-            Return Math.Atan2(-(x1 - x0), (y1 - y0))
-        End Function
-
         Public Function GetProfileIds() As ObjectIdCollection
             Return New ObjectIdCollection(Database.AllObjects().OfType(Of Profile)().Where(Function(p) p.AlignmentId = ObjectId).Select(Function(p) p.ObjectId).ToArray())
         End Function
