@@ -85,6 +85,43 @@ Public Class Civil3DApp
     End Function
 
     ''' <summary>
+    ''' Lists the names of the surfaces of type oType (-1 = every type) in combo and selects the
+    ''' first.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesCombo(ByRef combo As ComboBox, ByVal oType As SurfaceType)
+
+        fFillSurfacesComboNEW(combo, oType)
+        If combo.Items.Count > 0 Then combo.SelectedIndex = 0
+
+    End Sub
+
+    ''' <summary>
+    ''' Lists the names of the surfaces of type oType (-1 = every type) in combo; nothing is
+    ''' selected.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesComboNEW(ByRef combo As ComboBox, ByVal oType As SurfaceType)
+
+        combo.Items.Clear()
+        Using CurTrans As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
+            For Each surfId As ObjectId In CivilApplication.ActiveDocument.GetSurfaceIds
+                Dim oSurf As Autodesk.Civil.DatabaseServices.Surface = TryCast(CurTrans.GetObject(surfId, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
+                If oSurf Is Nothing Then Continue For
+                Dim sType As SurfaceType = SurfaceType.Tin
+                If TypeOf oSurf Is TinVolumeSurface Then
+                    sType = SurfaceType.TinVolume
+                ElseIf TypeOf oSurf Is GridVolumeSurface Then
+                    sType = SurfaceType.GridVolume
+                ElseIf TypeOf oSurf Is GridSurface Then
+                    sType = SurfaceType.Grid
+                End If
+                If oType = -1 Or oType = sType Then combo.Items.Add(oSurf.Name)
+            Next
+            CurTrans.Abort()
+        End Using
+
+    End Sub
+
+    ''' <summary>
     ''' Builds a TIN surface named SurfaceName from an optional point file, an optional breakline
     ''' file and an optional boundary. Any surface already using that name is erased first, so the
     ''' call replaces it rather than adding a second one.

@@ -136,6 +136,140 @@ Partial Friend Class frmVolumeSurface_GRID_Report
     End Sub
 
     ''' <summary>
+    ''' Annotates the grid volume surface cname on its own grid: grid lines with row letters and
+    ''' column numbers, a node block per node, a cut/fill block per cell and the two tables, all
+    ''' on the annotation layer and tagged with RDVGRIDVOL xdata holding the surface name.
+    ''' </summary>
+    Private Sub DrawVolGrid(ByVal cname As String)
+
+        Dim gradSurf As GridVolumeSurface = Civil3DApp.fOpenSurface(cname, OpenMode.ForRead)
+        If gradSurf Is Nothing Then Exit Sub
+        Dim oVolProps As VolumeSurfaceProperties = gradSurf.GetVolumeProperties
+        Dim oGridProps As GridSurfaceProperties = gradSurf.GetGridProperties
+        Dim oSurfBase As Autodesk.Civil.DatabaseServices.Surface = oVolProps.BaseSurface.GetObject(OpenMode.ForRead)
+        Dim oSurfComp As Autodesk.Civil.DatabaseServices.Surface = oVolProps.ComparisonSurface.GetObject(OpenMode.ForRead)
+        Dim dAng As Double = oGridProps.Orientation
+        Dim dSX As Double = oGridProps.SpacingX
+        Dim dSY As Double = oGridProps.SpacingY
+
+        ' The surface extents turned back into the grid's own axes give the rows and columns.
+        Dim oExt As Extents3d = gradSurf.GeometricExtents
+        Dim dMinU As Double = Double.MaxValue, dMaxU As Double = Double.MinValue
+        Dim dMinV As Double = Double.MaxValue, dMaxV As Double = Double.MinValue
+        For Each oPo As Point3d In {oExt.MinPoint, oExt.MaxPoint, New Point3d(oExt.MinPoint.X, oExt.MaxPoint.Y, 0), New Point3d(oExt.MaxPoint.X, oExt.MinPoint.Y, 0)}
+            Dim dU As Double = oPo.X * Math.Cos(dAng) + oPo.Y * Math.Sin(dAng)
+            Dim dV As Double = -oPo.X * Math.Sin(dAng) + oPo.Y * Math.Cos(dAng)
+            dMinU = Math.Min(dMinU, dU) : dMaxU = Math.Max(dMaxU, dU)
+            dMinV = Math.Min(dMinV, dV) : dMaxV = Math.Max(dMaxV, dV)
+        Next
+        Dim lU0 As Integer = Math.Floor(dMinU / dSX + 0.000001)
+        Dim lV0 As Integer = Math.Floor(dMinV / dSY + 0.000001)
+        Dim lCols As Integer = Math.Ceiling(dMaxU / dSX - 0.000001) - lU0
+        Dim lRows As Integer = Math.Ceiling(dMaxV / dSY - 0.000001) - lV0
+        If lCols < 1 Or lRows < 1 Then Exit Sub
+
+        ' NodeList has one row and one column more than CellList, and one more again so that the
+        ' tables, which stop one short of the upper bound, list every node and cell.
+        Dim CellList(lRows, lCols) As tVolumeCell
+        Dim NodeList(lRows + 1, lCols + 1) As tGridNode
+
+        For i As Integer = 0 To lRows - 1
+            For j As Integer = 0 To lCols - 1
+                Dim dX0 As Double = (lU0 + j) * dSX, dY0 As Double = (lV0 + i) * dSY
+                DoCell(i, j, New Point3d(dX0, dY0, 0), New Point3d(dX0 + dSX, dY0, 0), New Point3d(dX0 + dSX, dY0 + dSY, 0), New Point3d(dX0, dY0 + dSY, 0), dAng, gradSurf, CellList, NodeList)
+                CellList(i, j).cRow = Row2Letter(i)
+            Next
+        Next
+
+        For i As Integer = 0 To lRows
+            For j As Integer = 0 To lCols
+                NodeList(i, j).cRow = Row2Letter(i)
+                NodeList(i, j).dTopz = SurfZ(oSurfComp, NodeList(i, j).po)
+                NodeList(i, j).dBotZ = SurfZ(oSurfBase, NodeList(i, j).po)
+                NodeList(i, j).dDiff = SurfZ(gradSurf, NodeList(i, j).po)
+            Next
+        Next
+
+        ' Each cell is split into two triangles on its node differences; their volumes come from
+        ' GetItemVolumes, cut being below zero.
+        Dim oPar As TINVolRepParameters
+        For i As Integer = 0 To lRows - 1
+            For j As Integer = 0 To lCols - 1
+                If Not CellList(i, j).bExist Then Continue For
+                Dim n1 As tGridNode = NodeList(i, j), n2 As tGridNode = NodeList(i, j + 1)
+                Dim n3 As tGridNode = NodeList(i + 1, j + 1), n4 As tGridNode = NodeList(i + 1, j)
+                CellList(i, j).dFill = -999
+                CellList(i, j).dCut = -999
+                If n1.dDiff = -999 Or n2.dDiff = -999 Or n3.dDiff = -999 Or n4.dDiff = -999 Then Continue For
+                CellList(i, j).dFill = 0
+                CellList(i, j).dCut = 0
+                For Each oTri As tGridNode() In {New tGridNode() {n1, n2, n3}, New tGridNode() {n1, n3, n4}}
+                    Dim oItem As TINVolTriang
+                    oItem.dx1 = oTri(0).po.X : oItem.dy1 = oTri(0).po.Y : oItem.dZ1 = oTri(0).dDiff
+                    oItem.dx2 = oTri(1).po.X : oItem.dy2 = oTri(1).po.Y : oItem.dZ2 = oTri(1).dDiff
+                    oItem.dX3 = oTri(2).po.X : oItem.dY3 = oTri(2).po.Y : oItem.dZ3 = oTri(2).dDiff
+                    CalcAreas(oItem)
+                    GetItemVolumes(oItem, oPar)
+                    CellList(i, j).dFill += oItem.dFillVol
+                    CellList(i, j).dCut += Math.Abs(oItem.dCutVol)
+                Next
+            Next
+        Next
+
+        Dim cLayer As String = Module_UserInterfaseUtils.fGetTxtVal(txtLayer.Text, "GridAnnotation")
+        AcadUtilsFunctions.CreateLayer(cLayer, 7, False)
+        AcadUtilsFunctions.WriteRegApp("RDVGRIDVOL")
+        Dim bCellID As ObjectId = CreateCellBlock()
+        Dim bNodeID As ObjectId = CreateDifferenceBlock()
+        Dim bLineID As ObjectId = CreateGridLinesEndAnnotationBlock()
+        Dim _xdata As New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVGRIDVOL"), New TypedValue(DxfCode.ExtendedDataAsciiString, cname))
+
+        Using tm As Transaction = acd.tm.StartTransaction
+            Dim btbl As BlockTable = tm.GetObject(acd.db.BlockTableId, OpenMode.ForRead)
+            Dim btr As BlockTableRecord = tm.GetObject(btbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            For i As Integer = 0 To lRows
+                Dim pocol As New Point3dCollection({NodeList(i, 0).po, NodeList(i, lCols).po})
+                DrawPline(tm, btr, pocol, cLayer, _xdata)
+                InsertLineBlock(tm, btr, pocol, bLineID, dAng, Row2Letter(i), cLayer, _xdata)
+            Next
+            For j As Integer = 0 To lCols
+                Dim pocol As New Point3dCollection({NodeList(0, j).po, NodeList(lRows, j).po})
+                DrawPline(tm, btr, pocol, cLayer, _xdata)
+                InsertLineBlock(tm, btr, pocol, bLineID, dAng, j, cLayer, _xdata)
+            Next
+            For i As Integer = 0 To lRows
+                For j As Integer = 0 To lCols
+                    InsertGridBlock(tm, btr, NodeList(i, j), bNodeID, dAng, cLayer, _xdata)
+                Next
+            Next
+            For i As Integer = 0 To lRows - 1
+                For j As Integer = 0 To lCols - 1
+                    InsertCellBlock(tm, btr, CellList(i, j), bCellID, dAng, cLayer, _xdata)
+                Next
+            Next
+            tm.Commit()
+        End Using
+
+        ' The tables stand to the right of the surface, side by side.
+        Dim dScale As Double = Civil3DApp.g_Scale
+        Dim oTablePo As New Point3d(oExt.MaxPoint.X + 20 * dScale, oExt.MaxPoint.Y, 0)
+        Dim dWidth As Double = DrawNodesTable(cname, NodeList, oTablePo, dScale, _xdata)
+        DrawGridTable(cname, CellList, New Point3d(oTablePo.X + dWidth + 10 * dScale, oTablePo.Y, 0), dScale, _xdata)
+
+    End Sub
+
+    ''' <summary>
+    ''' Elevation of oSurf at oPo, or -999 where it has none.
+    ''' </summary>
+    Private Function SurfZ(ByVal oSurf As Autodesk.Civil.DatabaseServices.Surface, ByVal oPo As Point3d) As Double
+        Try
+            Return oSurf.FindElevationAtXY(oPo.X, oPo.Y)
+        Catch ex As System.Exception
+            Return -999
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Returns the id of block RDVCELLVOLUME, creating it first if it is missing. The result is
     ''' ObjectId.Null if an AutoCAD error occurs.
     ''' </summary>
@@ -794,7 +928,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
     ''' <summary>
     ''' Fills dArea (plan) and d3DArea (sloped) from the three corners.
     ''' </summary>
-    Public Sub CalcAreas(ByRef oItem As TINVolTriang)
+    Public Shared Sub CalcAreas(ByRef oItem As TINVolTriang)
 
         ' get volumes
 
@@ -850,7 +984,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
     ''' Sorts the triangle by which node heights are below zero, then stores cut and fill volumes
     ''' and areas in oItem. Below zero is read as cut.
     ''' </summary>
-    Public Function GetItemVolumes(ByRef oItem As TINVolTriang, ByRef oPar As TINVolRepParameters)
+    Public Shared Function GetItemVolumes(ByRef oItem As TINVolTriang, ByRef oPar As TINVolRepParameters)
 
         On Error Resume Next
 
@@ -927,7 +1061,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
     ''' cross zero. It then works out cut and fill for the corner piece and for the remaining
     ''' quadrilateral.
     ''' </summary>
-    Private Sub CalcCutFill(ByRef oItem As TINVolTriang, ByRef iInd As Short)
+    Private Shared Sub CalcCutFill(ByRef oItem As TINVolTriang, ByRef iInd As Short)
 
         On Error Resume Next
 
@@ -1362,7 +1496,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
 
     End Sub
 
-    Private Function d2DAngle(ByRef dp1() As Double, ByRef dp2() As Double) As Double
+    Private Shared Function d2DAngle(ByRef dp1() As Double, ByRef dp2() As Double) As Double
 
         d2DAngle = Utility.AngleFromXAxis(dp1, dp2)
 

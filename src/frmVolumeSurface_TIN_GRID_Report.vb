@@ -181,6 +181,140 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Me.Close()
     End Sub
 
+    ''' <summary>
+    ''' Lays a grid from pBase at angle dAng with steps dStepX, dStepY over the TIN volume surface
+    ''' sCellName and annotates it on layer cLayer: grid lines with row letters and column numbers,
+    ''' a node block per node (existing, design, difference), a cut/fill block per cell and the two
+    ''' tables, all tagged with RDVTINGRIDVOL xdata holding the surface name.
+    ''' </summary>
+    Private Sub CalcGrig(ByVal sCellName As String, ByVal pBase As Point3d, ByVal dAng As Double, ByVal dStepX As Double, ByVal dStepY As Double, ByVal cLayer As String)
+        If dStepX <= 0 Or dStepY <= 0 Then Exit Sub
+        Dim oVolSurf As Autodesk.Civil.DatabaseServices.TinVolumeSurface = Civil3DApp.fOpenSurface(sCellName, OpenMode.ForRead)
+        If oVolSurf Is Nothing Then Exit Sub
+        Dim volprop As Autodesk.Civil.DatabaseServices.VolumeSurfaceProperties = oVolSurf.GetVolumeProperties()
+        Dim surfBase As Autodesk.Civil.DatabaseServices.Surface = volprop.BaseSurface.GetObject(OpenMode.ForRead)
+        Dim surfComp As Autodesk.Civil.DatabaseServices.Surface = volprop.ComparisonSurface.GetObject(OpenMode.ForRead)
+        Report_in_work = True
+        '
+        ' The surface extents, taken into the grid's axes about pBase, give the rows and columns.
+        Dim oExt As Extents3d = oVolSurf.GeometricExtents
+        Dim dMinU As Double = Double.MaxValue, dMaxU As Double = Double.MinValue
+        Dim dMinV As Double = Double.MaxValue, dMaxV As Double = Double.MinValue
+        For Each oPo As Point3d In {oExt.MinPoint, oExt.MaxPoint, New Point3d(oExt.MinPoint.X, oExt.MaxPoint.Y, 0), New Point3d(oExt.MaxPoint.X, oExt.MinPoint.Y, 0)}
+            Dim dU As Double = (oPo.X - pBase.X) * Math.Cos(dAng) + (oPo.Y - pBase.Y) * Math.Sin(dAng)
+            Dim dV As Double = -(oPo.X - pBase.X) * Math.Sin(dAng) + (oPo.Y - pBase.Y) * Math.Cos(dAng)
+            dMinU = Math.Min(dMinU, dU) : dMaxU = Math.Max(dMaxU, dU)
+            dMinV = Math.Min(dMinV, dV) : dMaxV = Math.Max(dMaxV, dV)
+        Next
+        Dim iU0 As Integer = Math.Floor(dMinU / dStepX + 0.000001)
+        Dim iV0 As Integer = Math.Floor(dMinV / dStepY + 0.000001)
+        Dim iCols As Integer = Math.Ceiling(dMaxU / dStepX - 0.000001) - iU0
+        Dim iRows As Integer = Math.Ceiling(dMaxV / dStepY - 0.000001) - iV0
+        If iCols < 1 Or iRows < 1 Then Exit Sub
+        '
+        ' One row and column more than needed, as the tables stop one short of the upper bound.
+        Dim NodeList(iRows + 1, iCols + 1) As tGridNode
+        Dim CellList(iRows, iCols) As tVolumeCell
+        For i As Integer = 0 To iRows
+            For j As Integer = 0 To iCols
+                Dim dU As Double = (iU0 + j) * dStepX, dV As Double = (iV0 + i) * dStepY
+                NodeList(i, j).po = New Point3d(pBase.X + dU * Math.Cos(dAng) - dV * Math.Sin(dAng), pBase.Y + dU * Math.Sin(dAng) + dV * Math.Cos(dAng), 0)
+                NodeList(i, j).lRow = i
+                NodeList(i, j).lCol = j
+                NodeList(i, j).cRow = Row2Letter(i)
+                NodeList(i, j).dTopz = SurfZ(surfComp, NodeList(i, j).po)
+                NodeList(i, j).dBotZ = SurfZ(surfBase, NodeList(i, j).po)
+                NodeList(i, j).dDiff = SurfZ(oVolSurf, NodeList(i, j).po)
+            Next
+        Next
+        '
+        ' A cell counts when the volume surface has an elevation at its centre; its corners then
+        ' become nodes. Its two triangles give cut (below zero) and fill through GetItemVolumes.
+        Dim oPar As TINVolRepParameters
+        For i As Integer = 0 To iRows - 1
+            For j As Integer = 0 To iCols - 1
+                If bCancel_pressed Then Exit For
+                Dim n1 As tGridNode = NodeList(i, j), n2 As tGridNode = NodeList(i, j + 1)
+                Dim n3 As tGridNode = NodeList(i + 1, j + 1), n4 As tGridNode = NodeList(i + 1, j)
+                Dim pC As New Point3d((n1.po.X + n3.po.X) / 2, (n1.po.Y + n3.po.Y) / 2, 0)
+                CellList(i, j).lRow = i
+                CellList(i, j).lCol = j
+                CellList(i, j).cRow = Row2Letter(i)
+                CellList(i, j).po = pC
+                CellList(i, j).dFill = -999
+                CellList(i, j).dCut = -999
+                If SurfZ(oVolSurf, pC) = -999 Then Continue For
+                CellList(i, j).bExist = True
+                NodeList(i, j).bExist = True : NodeList(i, j + 1).bExist = True
+                NodeList(i + 1, j + 1).bExist = True : NodeList(i + 1, j).bExist = True
+                If n1.dDiff = -999 Or n2.dDiff = -999 Or n3.dDiff = -999 Or n4.dDiff = -999 Then Continue For
+                CellList(i, j).dFill = 0
+                CellList(i, j).dCut = 0
+                For Each oTri As tGridNode() In {New tGridNode() {n1, n2, n3}, New tGridNode() {n1, n3, n4}}
+                    Dim oItem As TINVolTriang
+                    oItem.dx1 = oTri(0).po.X : oItem.dy1 = oTri(0).po.Y : oItem.dZ1 = oTri(0).dDiff
+                    oItem.dx2 = oTri(1).po.X : oItem.dy2 = oTri(1).po.Y : oItem.dZ2 = oTri(1).dDiff
+                    oItem.dX3 = oTri(2).po.X : oItem.dY3 = oTri(2).po.Y : oItem.dZ3 = oTri(2).dDiff
+                    frmVolumeSurface_GRID_Report.CalcAreas(oItem)
+                    frmVolumeSurface_GRID_Report.GetItemVolumes(oItem, oPar)
+                    CellList(i, j).dFill += oItem.dFillVol
+                    CellList(i, j).dCut += Math.Abs(oItem.dCutVol)
+                Next
+            Next
+        Next
+        '
+        AcadUtilsFunctions.CreateLayer(cLayer, 7, False)
+        AcadUtilsFunctions.WriteRegApp("RDVTINGRIDVOL")
+        Dim bCellID As ObjectId = CreateCellBlock()
+        Dim bNodeID As ObjectId = CreateDifferenceBlock()
+        Dim bLineID As ObjectId = CreateGridLinesEndAnnotationBlock()
+        Dim _xdata As New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVTINGRIDVOL"), New TypedValue(DxfCode.ExtendedDataAsciiString, sCellName))
+        '
+        Using tm As Transaction = acd.tm.StartTransaction
+            Dim btbl As BlockTable = tm.GetObject(acd.db.BlockTableId, OpenMode.ForRead)
+            Dim btr As BlockTableRecord = tm.GetObject(btbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+            For i As Integer = 0 To iRows
+                Dim pocol As New Point3dCollection({NodeList(i, 0).po, NodeList(i, iCols).po})
+                DrawPline(tm, btr, pocol, cLayer, _xdata)
+                InsertLineBlock(tm, btr, pocol, bLineID, dAng, Row2Letter(i), cLayer, _xdata)
+            Next
+            For j As Integer = 0 To iCols
+                Dim pocol As New Point3dCollection({NodeList(0, j).po, NodeList(iRows, j).po})
+                DrawPline(tm, btr, pocol, cLayer, _xdata)
+                InsertLineBlock(tm, btr, pocol, bLineID, dAng, j, cLayer, _xdata)
+            Next
+            For i As Integer = 0 To iRows
+                For j As Integer = 0 To iCols
+                    InsertGridBlock(tm, btr, NodeList(i, j), bNodeID, dAng, cLayer, _xdata)
+                Next
+            Next
+            For i As Integer = 0 To iRows - 1
+                For j As Integer = 0 To iCols - 1
+                    InsertCellBlock(tm, btr, CellList(i, j), bCellID, dAng, cLayer, _xdata)
+                Next
+            Next
+            tm.Commit()
+        End Using
+        '
+        ' The tables stand to the right of the surface, side by side.
+        Dim dScale As Double = Civil3DApp.g_Scale
+        Dim oTablePo As New Point3d(oExt.MaxPoint.X + 20 * dScale, oExt.MaxPoint.Y, 0)
+        Dim dWidth As Double = DrawNodesTable(sCellName, NodeList, oTablePo, dScale, _xdata)
+        DrawGridTable(sCellName, CellList, New Point3d(oTablePo.X + dWidth + 10 * dScale, oTablePo.Y, 0), dScale, _xdata)
+        Report_in_work = False
+    End Sub
+
+    ''' <summary>
+    ''' Elevation of oSurf at oPo, or -999 where it has none.
+    ''' </summary>
+    Private Function SurfZ(ByVal oSurf As Autodesk.Civil.DatabaseServices.Surface, ByVal oPo As Point3d) As Double
+        Try
+            Return oSurf.FindElevationAtXY(oPo.X, oPo.Y)
+        Catch ex As System.Exception
+            Return -999
+        End Try
+    End Function
+
     Private Sub cmdPickAngle_Click(eventSender As Object, eventArgs As EventArgs) Handles cmdPickAngle.Click
         On Error Resume Next
 

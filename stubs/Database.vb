@@ -157,7 +157,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Structure
 
-    Public Class ResultBuffer
+    Partial Public Class ResultBuffer
         Implements IEnumerable, IDisposable
         Private ReadOnly items As New List(Of TypedValue)
         Public Sub New()

@@ -743,7 +743,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         BottomRight = 9
     End Enum
 
-    Public Class Cell
+    Partial Public Class Cell
         Public Property TextHeight As Double
         Public Property TextString As String = ""
         Public Property Alignment As CellAlignment
@@ -768,7 +768,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     <DxfName("ACAD_TABLE")>
-    Public Class Table
+    Partial Public Class Table
         Inherits Entity
         Public Property Position As Point3d
         Public Property TableStyle As ObjectId
