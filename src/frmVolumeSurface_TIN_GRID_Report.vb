@@ -296,11 +296,12 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
             tm.Commit()
         End Using
         '
-        ' The tables stand to the right of the surface, side by side.
+        ' The tables asked for stand to the right of the surface, side by side.
         Dim dScale As Double = Civil3DApp.g_Scale
         Dim oTablePo As New Point3d(oExt.MaxPoint.X + 20 * dScale, oExt.MaxPoint.Y, 0)
-        Dim dWidth As Double = DrawNodesTable(sCellName, NodeList, oTablePo, dScale, _xdata)
-        DrawGridTable(sCellName, CellList, New Point3d(oTablePo.X + dWidth + 10 * dScale, oTablePo.Y, 0), dScale, _xdata)
+        Dim dWidth As Double = 0
+        If chkDrawPointsTable.Checked Then dWidth = DrawNodesTable(sCellName, NodeList, oTablePo, dScale, _xdata) + 10 * dScale
+        If chkDrawGridTable.Checked Then DrawGridTable(sCellName, CellList, New Point3d(oTablePo.X + dWidth, oTablePo.Y, 0), dScale, _xdata)
         Report_in_work = False
     End Sub
 

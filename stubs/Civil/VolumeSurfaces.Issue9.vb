@@ -158,10 +158,14 @@ Namespace Autodesk.Civil.DatabaseServices
         Public Overrides Function FindElevationAtXY(x As Double, y As Double) As Double
             Dim u, v As Double
             ToGrid(x, y, u, v)
-            Dim i = CInt(Math.Floor(u)), j = CInt(Math.Floor(v))
-            For Each t In CellTriangles(i, j)
-                Dim z = New TinSurfaceTriangle(New TinSurfaceVertex(t(0)), New TinSurfaceVertex(t(1)), New TinSurfaceVertex(t(2))).ElevationAt(x, y)
-                If Not Double.IsNaN(z) Then Return z
+            ' A point on a grid line may lie in the cell below or to the left as well.
+            For Each i In {CInt(Math.Floor(u)), CInt(Math.Floor(u)) - 1}
+                For Each j In {CInt(Math.Floor(v)), CInt(Math.Floor(v)) - 1}
+                    For Each t In CellTriangles(i, j)
+                        Dim z = New TinSurfaceTriangle(New TinSurfaceVertex(t(0)), New TinSurfaceVertex(t(1)), New TinSurfaceVertex(t(2))).ElevationAt(x, y)
+                        If Not Double.IsNaN(z) Then Return z
+                    Next
+                Next
             Next
             Throw New PointNotOnEntityException("The point is outside the surface.")
         End Function
