@@ -205,6 +205,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 CellList(i, j).dCut = 0
                 For Each oTri As tGridNode() In {New tGridNode() {n1, n2, n3}, New tGridNode() {n1, n3, n4}}
                     Dim oItem As TINVolTriang
+                    TriClean(oItem)
                     oItem.dx1 = oTri(0).po.X : oItem.dy1 = oTri(0).po.Y : oItem.dZ1 = oTri(0).dDiff
                     oItem.dx2 = oTri(1).po.X : oItem.dy2 = oTri(1).po.Y : oItem.dZ2 = oTri(1).dDiff
                     oItem.dX3 = oTri(2).po.X : oItem.dY3 = oTri(2).po.Y : oItem.dZ3 = oTri(2).dDiff
@@ -562,7 +563,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
 
 #Region "compute"
 
-    Private Sub TriClean(ByRef tri As TINVolTriang)
+    Friend Shared Sub TriClean(ByRef tri As TINVolTriang)
         ' Every field is reset so a reused triangle carries nothing over from the last one.
         ' iDeterminant is not reset here, but GetItemVolumes sets it first.
         tri.dx1 = 0

@@ -194,7 +194,6 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim volprop As Autodesk.Civil.DatabaseServices.VolumeSurfaceProperties = oVolSurf.GetVolumeProperties()
         Dim surfBase As Autodesk.Civil.DatabaseServices.Surface = volprop.BaseSurface.GetObject(OpenMode.ForRead)
         Dim surfComp As Autodesk.Civil.DatabaseServices.Surface = volprop.ComparisonSurface.GetObject(OpenMode.ForRead)
-        Report_in_work = True
         '
         ' The surface extents, taken into the grid's axes about pBase, give the rows and columns.
         Dim oExt As Extents3d = oVolSurf.GeometricExtents
@@ -211,6 +210,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim iCols As Integer = Math.Ceiling(dMaxU / dStepX - 0.000001) - iU0
         Dim iRows As Integer = Math.Ceiling(dMaxV / dStepY - 0.000001) - iV0
         If iCols < 1 Or iRows < 1 Then Exit Sub
+        Report_in_work = True
         '
         ' One row and column more than needed, as the tables stop one short of the upper bound.
         Dim NodeList(iRows + 1, iCols + 1) As tGridNode
@@ -252,6 +252,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
                 CellList(i, j).dCut = 0
                 For Each oTri As tGridNode() In {New tGridNode() {n1, n2, n3}, New tGridNode() {n1, n3, n4}}
                     Dim oItem As TINVolTriang
+                    frmVolumeSurface_GRID_Report.TriClean(oItem)
                     oItem.dx1 = oTri(0).po.X : oItem.dy1 = oTri(0).po.Y : oItem.dZ1 = oTri(0).dDiff
                     oItem.dx2 = oTri(1).po.X : oItem.dy2 = oTri(1).po.Y : oItem.dZ2 = oTri(1).dDiff
                     oItem.dX3 = oTri(2).po.X : oItem.dY3 = oTri(2).po.Y : oItem.dZ3 = oTri(2).dDiff

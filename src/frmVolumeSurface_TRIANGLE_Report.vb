@@ -6,8 +6,8 @@ Imports acApp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 ''' <summary>
 ''' Reports the cut and fill of every triangle of a TIN volume surface in the drawing: the
 ''' triangles with their cut/fill texts, the points with their elevation differences, and the
-''' totals. Each triangle's areas and volumes come from frmVolumeSurface_GRID_Report.CalcAreas and
-''' GetItemVolumes, with cut below zero.
+''' totals. Each triangle's areas and volumes come from frmVolumeSurface_GRID_Report's TriClean,
+''' CalcAreas and GetItemVolumes, with cut below zero.
 ''' </summary>
 Partial Friend Class frmVolumeSurface_TRIANGLE_Report
 
@@ -110,6 +110,7 @@ Partial Friend Class frmVolumeSurface_TRIANGLE_Report
 
         For Each oTr As Autodesk.Civil.DatabaseServices.TinSurfaceTriangle In oVolSurf.GetTriangles(False)
             Dim oItem As TINVolTriang
+            frmVolumeSurface_GRID_Report.TriClean(oItem)
             oItem.dx1 = oTr.Vertex1.Location.X : oItem.dy1 = oTr.Vertex1.Location.Y : oItem.dZ1 = oTr.Vertex1.Location.Z
             oItem.dx2 = oTr.Vertex2.Location.X : oItem.dy2 = oTr.Vertex2.Location.Y : oItem.dZ2 = oTr.Vertex2.Location.Z
             oItem.dX3 = oTr.Vertex3.Location.X : oItem.dY3 = oTr.Vertex3.Location.Y : oItem.dZ3 = oTr.Vertex3.Location.Z

@@ -69,6 +69,27 @@ Public Class Issue9Tests
     End Sub
 
     <Fact>
+    Public Sub TinGridReport_TurnsTheGridByThePickedAngleAndErasesOnlyItsOwnSurface()
+        Prism("A") : Prism("B")
+        For Each name In {"A", "B", "A"}
+            Answer("90")
+            ShowAndDo(New frmVolumeSurface_TIN_GRID_Report(), Sub(f)
+                                                                  Dim r = DirectCast(f, frmVolumeSurface_TIN_GRID_Report)
+                                                                  r.comboTinVol.SelectedItem = name
+                                                                  r.cmdPickAngle.PerformClick()
+                                                                  Assert.Equal((90.0).ToString("0.00"), r.txtAng.Text)
+                                                                  r.txtXbase.Text = "0" : r.txtYbase.Text = "0" : r.TextStepX.Text = "10" : r.TextStepY.Text = "5"
+                                                                  r.cmdOK.PerformClick()
+                                                              End Sub)
+        Next
+        Dim cells = Blocks("RDVCELLVOLUME")
+        Assert.Equal(16, cells.Count)
+        Assert.Equal(2000, SumAttributes(cells, "FILLVOLUME", "F="), 6)
+        Assert.All(cells, Sub(c) Assert.Equal(Math.PI / 2, c.Rotation, 9))
+        Assert.Equal(8, cells.Where(Function(c) c.Layer = "B-GridVolumeAnnotation").Count)
+    End Sub
+
+    <Fact>
     Public Sub GridReport_AnnotatesTheGridVolumeSurfaceOnItsOwnGrid()
         GridVolumeSurface.Create("GVOL", Plane("EG", 10), Plane("FG", 12.5), 5, 5, 0)
         ShowAndDo(New frmVolumeSurface_GRID_Report(), Sub(f)
@@ -119,6 +140,13 @@ Public Class Issue9Tests
         Assert.Contains("TOTAL CUT = " & (200.0).ToString("0.00"), t)
         Assert.Contains("TOTAL FILL = " & (200.0).ToString("0.00"), t)
         Assert.Contains("NET = " & (0.0).ToString("0.00"), t)
+        ' On a grid of 4 the cells astride x = 10 are split by the grid report too.
+        GridVolumeSurface.Create("GX", Plane("EG2", 10), Plane("FG2", 10, 0.2), 4, 4, 0)
+        ShowAndDo(New frmVolumeSurface_GRID_Report(), Sub(f) DirectCast(f, frmVolumeSurface_GRID_Report).Command1.PerformClick())
+        Dim cells = Blocks("RDVCELLVOLUME")
+        Assert.Equal(25, cells.Count)
+        Assert.Equal(200, SumAttributes(cells, "CUTVOLUME", "C="), 6)
+        Assert.Equal(200, SumAttributes(cells, "FILLVOLUME", "F="), 6)
     End Sub
 
     <Fact>
