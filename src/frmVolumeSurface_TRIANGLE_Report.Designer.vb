@@ -52,6 +52,7 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'Frame1
         '
+        Me.Frame1.Name = "Frame1"
         Me.Frame1.Controls.Add(Me.comboTinVol)
         Me.Frame1.Controls.Add(Me.StatList)
         Me.Frame1.Location = New System.Drawing.Point(8, 8)
@@ -60,17 +61,20 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'comboTinVol
         '
+        Me.comboTinVol.Name = "comboTinVol"
         Me.comboTinVol.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.comboTinVol.Location = New System.Drawing.Point(8, 20)
         Me.comboTinVol.Size = New System.Drawing.Size(244, 21)
         '
         'StatList
         '
+        Me.StatList.Name = "StatList"
         Me.StatList.Location = New System.Drawing.Point(8, 48)
         Me.StatList.Size = New System.Drawing.Size(244, 95)
         '
         'Frame2
         '
+        Me.Frame2.Name = "Frame2"
         Me.Frame2.Controls.Add(Me.chkTriang)
         Me.Frame2.Controls.Add(Me.txtTriLayer)
         Me.Frame2.Controls.Add(Me.Label1)
@@ -87,6 +91,7 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'chkTriang
         '
+        Me.chkTriang.Name = "chkTriang"
         Me.chkTriang.Checked = True
         Me.chkTriang.Location = New System.Drawing.Point(8, 18)
         Me.chkTriang.Size = New System.Drawing.Size(110, 20)
@@ -94,24 +99,28 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'txtTriLayer
         '
+        Me.txtTriLayer.Name = "txtTriLayer"
         Me.txtTriLayer.Location = New System.Drawing.Point(120, 18)
         Me.txtTriLayer.Size = New System.Drawing.Size(132, 20)
         Me.txtTriLayer.Text = "TINVolumeTriangles"
         '
         'Label1
         '
+        Me.Label1.Name = "Label1"
         Me.Label1.Location = New System.Drawing.Point(8, 42)
         Me.Label1.Size = New System.Drawing.Size(110, 20)
         Me.Label1.Text = "Text Height"
         '
         'txtTH
         '
+        Me.txtTH.Name = "txtTH"
         Me.txtTH.Location = New System.Drawing.Point(120, 42)
         Me.txtTH.Size = New System.Drawing.Size(60, 20)
         Me.txtTH.Text = "1.00"
         '
         'chkPoints
         '
+        Me.chkPoints.Name = "chkPoints"
         Me.chkPoints.Checked = True
         Me.chkPoints.Location = New System.Drawing.Point(8, 66)
         Me.chkPoints.Size = New System.Drawing.Size(110, 20)
@@ -119,30 +128,35 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'txtPoLayer
         '
+        Me.txtPoLayer.Name = "txtPoLayer"
         Me.txtPoLayer.Location = New System.Drawing.Point(120, 66)
         Me.txtPoLayer.Size = New System.Drawing.Size(132, 20)
         Me.txtPoLayer.Text = "TINVolumePoints"
         '
         'Label2
         '
+        Me.Label2.Name = "Label2"
         Me.Label2.Location = New System.Drawing.Point(8, 90)
         Me.Label2.Size = New System.Drawing.Size(110, 20)
         Me.Label2.Text = "Point Text Height"
         '
         'txtPH
         '
+        Me.txtPH.Name = "txtPH"
         Me.txtPH.Location = New System.Drawing.Point(120, 90)
         Me.txtPH.Size = New System.Drawing.Size(60, 20)
         Me.txtPH.Text = "1.00"
         '
         'chkPrefix
         '
+        Me.chkPrefix.Name = "chkPrefix"
         Me.chkPrefix.Location = New System.Drawing.Point(8, 112)
         Me.chkPrefix.Size = New System.Drawing.Size(244, 18)
         Me.chkPrefix.Text = "Use TIN Volume name as layers prefix"
         '
         'chkErase
         '
+        Me.chkErase.Name = "chkErase"
         Me.chkErase.Checked = True
         Me.chkErase.Location = New System.Drawing.Point(8, 130)
         Me.chkErase.Size = New System.Drawing.Size(244, 18)
@@ -150,18 +164,21 @@ Partial Class frmVolumeSurface_TRIANGLE_Report
         '
         'cmdOK
         '
+        Me.cmdOK.Name = "cmdOK"
         Me.cmdOK.Location = New System.Drawing.Point(110, 322)
         Me.cmdOK.Size = New System.Drawing.Size(75, 25)
         Me.cmdOK.Text = "OK"
         '
         'cmdCancel
         '
+        Me.cmdCancel.Name = "cmdCancel"
         Me.cmdCancel.Location = New System.Drawing.Point(193, 322)
         Me.cmdCancel.Size = New System.Drawing.Size(75, 25)
         Me.cmdCancel.Text = "Cancel"
         '
         'frmVolumeSurface_TRIANGLE_Report
         '
+        Me.Name = "frmVolumeSurface_TRIANGLE_Report"
         Me.AcceptButton = Me.cmdOK
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(276, 355)
