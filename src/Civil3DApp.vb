@@ -85,6 +85,43 @@ Public Class Civil3DApp
     End Function
 
     ''' <summary>
+    ''' Lists the names of the surfaces of type oType (-1 = every type) in combo and selects the
+    ''' first; with none, the combo's text is emptied.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesCombo(ByRef combo As ComboBox, ByVal oType As SurfaceType)
+
+        fFillSurfacesComboNEW(combo, oType)
+        If combo.Items.Count > 0 Then combo.SelectedIndex = 0 Else combo.Text = ""
+
+    End Sub
+
+    ''' <summary>
+    ''' Lists the names of the surfaces of type oType (-1 = every type) in combo; nothing is
+    ''' selected.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesComboNEW(ByRef combo As ComboBox, ByVal oType As SurfaceType)
+
+        combo.Items.Clear()
+        Using CurTrans As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
+            For Each surfId As ObjectId In CivilApplication.ActiveDocument.GetSurfaceIds
+                Dim oSurf As Autodesk.Civil.DatabaseServices.Surface = TryCast(CurTrans.GetObject(surfId, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
+                If oSurf Is Nothing Then Continue For
+                Dim sType As SurfaceType = SurfaceType.Tin
+                If TypeOf oSurf Is TinVolumeSurface Then
+                    sType = SurfaceType.TinVolume
+                ElseIf TypeOf oSurf Is GridVolumeSurface Then
+                    sType = SurfaceType.GridVolume
+                ElseIf TypeOf oSurf Is GridSurface Then
+                    sType = SurfaceType.Grid
+                End If
+                If oType = -1 Or oType = sType Then combo.Items.Add(oSurf.Name)
+            Next
+            CurTrans.Abort()
+        End Using
+
+    End Sub
+
+    ''' <summary>
     ''' Builds a TIN surface named SurfaceName from an optional point file, an optional breakline
     ''' file and an optional boundary. Any surface already using that name is erased first, so the
     ''' call replaces it rather than adding a second one.
@@ -563,19 +600,6 @@ Public Class Civil3DApp
         ' after the Clear above.
         If combo.Items.Count > 0 Then combo.SelectedIndex = 0
 
-    End Sub
-
-    ''' <summary>
-    ''' Fills the combo with the surface names as FillSurfaceNamesCB does, keeping only surfaces of
-    ''' the given type (Tin keeps TinSurface); a negative type keeps them all.
-    ''' </summary>
-    Public Shared Sub fFillSurfacesCombo(ByVal combo As ComboBox, ByVal sType As SurfaceType)
-        FillSurfaceNamesCB(combo)
-        If sType < 0 Then Exit Sub
-        For i As Integer = combo.Items.Count - 1 To 0 Step -1
-            If fOpenSurface(combo.Items(i)).GetType.Name <> sType.ToString & "Surface" Then combo.Items.RemoveAt(i)
-        Next
-        If combo.Items.Count > 0 Then combo.SelectedIndex = 0 Else combo.Text = ""
     End Sub
 
     ''' <summary>

@@ -1,6 +1,5 @@
 ' Stand-in for the CAD host's drawing kinds used by the viewport grid (Autodesk.AutoCAD.DatabaseServices
-' and Geometry): the intersection modes, filled three-corner solids, block definition units and
-' annotative state, zero-length vectors and matrices given as 16 numbers.
+' and Geometry): the intersection modes, filled three-corner solids, zero-length vectors and matrices given as 16 numbers.
 Imports Autodesk.AutoCAD.Geometry
 
 Namespace Autodesk.AutoCAD.DatabaseServices
@@ -12,21 +11,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ExtendArgument = 2
         ExtendBoth = 3
     End Enum
-
-    Public Enum UnitsValue
-        Undefined = 0
-    End Enum
-
-    Public Enum AnnotativeStates
-        NotApplicable = 0
-        [False] = 1
-        [True] = 2
-    End Enum
-
-    Partial Public Class BlockTableRecord
-        Public Property Units As UnitsValue
-        Public Property Annotative As AnnotativeStates
-    End Class
 
     ''' <summary>A filled area bounded by three (or four) corners.</summary>
     <DxfName("SOLID")>

@@ -1,12 +1,6 @@
-' Stand-in for the host's TIN surface parts read by the REG/DIS writers (Autodesk.Civil.*): the kinds
-' of surface, a triangle's edges (shared by neighbouring triangles) and the breaklines a surface keeps.
+' Stand-in for the host's TIN surface parts read by the REG/DIS writers (Autodesk.Civil.*): a
+' triangle's edges (shared by neighbouring triangles) and the breaklines a surface keeps.
 Imports Autodesk.AutoCAD.Geometry
-
-Namespace Autodesk.Civil
-    Public Enum SurfaceType
-        Tin = 0
-    End Enum
-End Namespace
 
 Namespace Autodesk.Civil.DatabaseServices
     ''' <summary>The straight side between two vertices; neighbouring triangles hold the same edge.</summary>
