@@ -85,6 +85,21 @@ Public Class Civil3DApp
     End Function
 
     ''' <summary>
+    ''' Fills the combo with the names of the surfaces of one kind (a negative kind lists them all)
+    ''' and selects the first.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesCombo(ByRef combo As ComboBox, ByVal sType As SurfaceType)
+
+        FillSurfaceNamesCB(combo)
+        If sType < 0 Then Exit Sub
+        For n As Integer = combo.Items.Count - 1 To 0 Step -1
+            If fOpenSurface(combo.Items(n).ToString).GetType.Name <> sType.ToString & "Surface" Then combo.Items.RemoveAt(n)
+        Next
+        If combo.Items.Count > 0 Then combo.SelectedIndex = 0
+
+    End Sub
+
+    ''' <summary>
     ''' Builds a TIN surface named SurfaceName from an optional point file, an optional breakline
     ''' file and an optional boundary. Any surface already using that name is erased first, so the
     ''' call replaces it rather than adding a second one.

@@ -278,7 +278,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
     End Class
 
-    Public Class Transaction
+    Partial Public Class Transaction
         Implements IDisposable
         Private ReadOnly manager As TransactionManager
         Private ReadOnly created As New List(Of DBObject)

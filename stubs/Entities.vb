@@ -611,7 +611,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Enum
 
     <DxfName("TEXT")>
-    Public Class DBText
+    Partial Public Class DBText
         Inherits Entity
         Public Property Position As Point3d
         Public Property AlignmentPoint As Point3d
