@@ -28,9 +28,12 @@ Public Class Issue7Tests
         Return al.GetProfileIds().Cast(Of ObjectId)().Select(Function(i) DirectCast(i.GetObject(OpenMode.ForRead), Profile)).ToList()
     End Function
 
-    ''' <summary>Runs act with the form on screen; message boxes it shows are closed and their text kept.</summary>
+    ''' <summary>
+    ''' Like ShowAndDo, but act runs only on the first Shown (Mono raises it again when a form that
+    ''' hid itself to let the user pick shows again); message boxes are closed and their text kept.
+    ''' </summary>
     Private Shared Function ShowAndCollectMessages(form As Form, act As Action(Of Form)) As List(Of String)
-        Dim texts As New List(Of String)
+        Dim texts As New List(Of String), ran = False, err As Exception = Nothing
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.Cast(Of Form)().ToList()
@@ -41,12 +44,20 @@ Public Class Issue7Tests
                                    End If
                                Next
                            End Sub
+        AddHandler form.Shown, Sub()
+                                   If ran Then Return
+                                   ran = True
+                                   Try
+                                       act(form)
+                                   Catch ex As Exception
+                                       err = ex
+                                   End Try
+                                   If form.Visible Then form.Close()
+                               End Sub
         t.Start()
-        Try
-            ShowAndDo(form, act)
-        Finally
-            t.Stop()
-        End Try
+        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(IntPtr.Zero, form, False)
+        t.Stop()
+        If err IsNot Nothing Then Throw New Exception("The form's action failed", err)
         Return texts
     End Function
 
@@ -115,5 +126,112 @@ Public Class Issue7Tests
         Assert.Equal(10, Texts("SEC-ELEV").Count)
         run({0}, False)
         Assert.Equal(16, Texts("SEC-ELEV").Count)
+    End Sub
+
+    ''' <summary>A TIN surface on the plane z = 100 + 0.1x + 0.05y over a 20-unit grid.</summary>
+    Private Function Ground(name As String) As ObjectId
+        Dim id = TinSurface.Create(Db, name)
+        Dim pts As New Point3dCollection
+        For x = -20 To 120 Step 20
+            For y = -20 To 80 Step 20
+                pts.Add(New Point3d(x, y, 100 + 0.1 * x + 0.05 * y))
+            Next
+        Next
+        DirectCast(id.GetObject(OpenMode.ForWrite), TinSurface).AddVertices(pts)
+        Return id
+    End Function
+
+    Private Function Views() As List(Of ProfileView)
+        Return ModelSpace(Of ProfileView)()
+    End Function
+
+    <Fact>
+    Public Sub FastProfiles_SurfaceProfileAndStackedViewForEachCheckedAlignment()
+        Dim a1 = Road("A1", 0, 0, 100, 0)
+        Dim a2 = Road("A2", 0, 0, 30, 40, 30, 60)
+        Ground("EG")
+        Answer("1000,2000")
+        ShowAndDo(New frmFastProfiles(), Sub(f)
+                                             Dim frm = DirectCast(f, frmFastProfiles)
+                                             Assert.Equal({"A1", "A2"}, frm.lstBox1.CheckedItems.Cast(Of String)())
+                                             Assert.Equal("EG", frm.ComboSurf.Text)
+                                             frm.cmdOk.PerformClick()
+                                         End Sub)
+        Dim p1 = Profiles(a1).Single(), p2 = Profiles(a2).Single()
+        Assert.Equal("EG1", p1.Name)
+        Assert.Equal(0, p1.StartingStation, 6) : Assert.Equal(100, p1.EndingStation, 6)
+        For Each s In {0.0, 13.0, 55.5, 100.0}
+            Assert.Equal(100 + 0.1 * s, p1.ElevationAt(s), 6)
+        Next
+        ' A2 turns north at station 50 (30, 40): the grade changes there.
+        Assert.Equal(100 + 0.1 * 15 + 0.05 * 20, p2.ElevationAt(25), 6)
+        Assert.Equal(100 + 0.1 * 30 + 0.05 * 50, p2.ElevationAt(60), 6)
+        Dim v = Views().OrderBy(Function(x) x.Location.Y).ToList()
+        Assert.Equal(2, v.Count)
+        Assert.Equal(a1, v(0).AlignmentId)
+        Assert.Equal(New Point3d(1000, 2000, 0), v(0).Location)
+        ' The first view spans elevations 100 to 110 (ten times exaggerated: 100 high); the next sits 5% above it.
+        Assert.Equal(New Point3d(1000, 2105, 0), v(1).Location)
+        Assert.Equal(a2, v(1).AlignmentId)
+    End Sub
+
+    <Fact>
+    Public Sub FastProfiles_NothingCheckedOrNoSurface_SaysSoAndMakesNothing()
+        Road("A1", 0, 0, 100, 0)
+        Dim msgs = ShowAndCollectMessages(New frmFastProfiles(), Sub(f)
+                                                                     Dim frm = DirectCast(f, frmFastProfiles)
+                                                                     frm.cmdOk.PerformClick()
+                                                                     frm.Button2.PerformClick()
+                                                                     Ground("EG")
+                                                                     frm.cmdOk.PerformClick()
+                                                                 End Sub)
+        Assert.Equal({"Select Surface first", "Nothing selected"}, msgs)
+        Assert.Empty(Views())
+        Assert.Empty(Profiles(ModelSpace(Of Alignment)().Single().ObjectId))
+    End Sub
+    Private Function Poly3d(ParamArray xyz As Double()) As ObjectId
+        Dim pts As New Point3dCollection
+        For i = 0 To xyz.Length - 1 Step 3
+            pts.Add(New Point3d(xyz(i), xyz(i + 1), xyz(i + 2)))
+        Next
+        Return AddEntity(New Polyline3d(Poly3dType.SimplePoly, pts, False))
+    End Function
+
+    Private Shared Function PVIs(p As Profile) As List(Of Double())
+        Return p.PVIs.Cast(Of ProfilePVI)().Select(Function(v) {v.Station, v.Elevation}).ToList()
+    End Function
+
+    <Fact>
+    Public Sub PLine2Plof_Each3dPolylineBecomesAProfileOfItsStationsAndHeights()
+        Road("B0", 0, 50, 10, 50)
+        Dim a1 = Road("A1", 0, 0, 100, 0)
+        Dim pl1 = Poly3d(0, 5, 10, 40, -3, 14, 100, 2, 8)
+        ' Drawn backwards, with a last vertex beyond the alignment's end.
+        Dim pl2 = Poly3d(90, 1, 20, 30, 1, 17, 10, -1, 15, 130, 0, 99)
+        Dim flat = AddEntity(New Polyline2d(Poly2dType.SimplePoly, New Point3dCollection From {New Point3d(0, 0, 0), New Point3d(50, 0, 0)}, 0, False, 0, 0, Nothing))
+        Answer(Handle(pl1) & " " & Handle(pl2) & " " & Handle(flat))
+        ShowAndCollectMessages(New frmPLine2Plof(), Sub(f)
+                                           Dim frm = DirectCast(f, frmPLine2Plof)
+                                           frm.comboAxis.SelectedItem = "A1"
+                                           frm.cmdSelect.PerformClick()
+                                           Assert.Equal("Selected :3 polylines", frm.lblSelected.Text)
+                                           frm.cmdOK.PerformClick()
+                                       End Sub)
+        Dim ps = Profiles(a1)
+        Assert.Equal({Handle(pl1), Handle(pl2)}, ps.Select(Function(p) p.Name))
+        Assert.Equal({({0.0, 10.0}), ({40.0, 14.0}), ({100.0, 8.0})}, PVIs(ps(0)))
+        Assert.Equal({({10.0, 15.0}), ({30.0, 17.0}), ({90.0, 20.0})}, PVIs(ps(1)))
+        Assert.Equal(12.0, ps(0).ElevationAt(20), 9)
+    End Sub
+
+    <Fact>
+    Public Sub PLine2Plof_NoSelection_SaysSoAndMakesNoProfile()
+        Dim a1 = Road("A1", 0, 0, 100, 0)
+        Dim msgs = ShowAndCollectMessages(New frmPLine2Plof(), Sub(f)
+                                                                   Dim frm = DirectCast(f, frmPLine2Plof)
+                                                                   frm.cmdOK.PerformClick()
+                                                               End Sub)
+        Assert.Equal({"Select 3d Polylines first"}, msgs)
+        Assert.Empty(Profiles(a1))
     End Sub
 End Class
