@@ -234,4 +234,62 @@ Public Class Issue7Tests
         Assert.Equal({"Select 3d Polylines first"}, msgs)
         Assert.Empty(Profiles(a1))
     End Sub
+    Private Function Marks(Of T As Autodesk.AutoCAD.DatabaseServices.Entity)() As List(Of T)
+        Return ModelSpace(Of T)().Where(Function(e) e.Layer = "C-ROAD-JUNCTION").ToList()
+    End Function
+
+    Private Shared Function FlagName(b As BlockReference) As String
+        Return b.AttributeCollection.Cast(Of ObjectId)().Select(Function(i) DirectCast(i.GetObject(OpenMode.ForRead), AttributeReference)).Single(Function(a) a.Tag = "FlagReferenceName").TextString
+    End Function
+
+    ''' <summary>A1 runs east, A2 north through A1's station 40 (A2's station 50); each has a view.</summary>
+    Private Sub CrossingRoads()
+        Dim a1 = Road("A1", 0, 0, 100, 0)
+        Prof(a1, "P1", 0, 10, 100, 30)
+        Dim a2 = Road("A2", 40, -50, 40, 50)
+        Prof(a2, "Q1", 0, 5, 100, 15)
+        Prof(a2, "Q2", 0, 7, 100, 7)
+        ProfileView.Create(a1, New Point3d(0, 1000, 0))
+        ProfileView.Create(a2, New Point3d(500, 1000, 0))
+    End Sub
+
+    <Fact>
+    Public Sub Junctions_MarkCrossingRoadsElevationsAndAFlagInEachOthersViews()
+        CrossingRoads()
+        Call New clsAlignmentJunctions().DrawJunctions()
+        ' A1's view (elevations from 10, ten to one): Q1 = 10 and Q2 = 7 at A2's station 50, drawn at A1's 40.
+        Dim txt = Marks(Of DBText)().ToDictionary(Function(x) x.TextString, Function(x) x.Position)
+        Assert.Equal(New Point3d(45, 1001, 0), txt("10.00"))
+        Assert.Equal(New Point3d(35, 1001, 0), txt("Q1"))
+        Assert.Equal(New Point3d(45, 971, 0), txt("7.00"))
+        Assert.Equal(New Point3d(35, 971, 0), txt("Q2"))
+        ' A2's view (elevations from 5): P1 = 18 at A1's station 40, drawn at A2's 50.
+        Assert.Equal(New Point3d(555, 1131, 0), txt("18.00"))
+        Assert.Equal(New Point3d(545, 1131, 0), txt("P1"))
+        Assert.Equal(6, txt.Count)
+        ' Flags on a line from the lowest to the highest of both roads' elevations (7 to 18), named after the other road.
+        Dim flags = Marks(Of BlockReference)().OrderBy(Function(b) b.Position.X).ToList()
+        Assert.Equal({New Point3d(40, 1080, 0), New Point3d(550, 1130, 0)}, flags.Select(Function(b) b.Position))
+        Assert.Equal({"A2", "A1"}, flags.Select(AddressOf FlagName))
+        Dim lines = Marks(Of Line)()
+        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(40, 970, 0) AndAlso l.EndPoint = New Point3d(40, 1080, 0))
+        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(550, 1020, 0) AndAlso l.EndPoint = New Point3d(550, 1130, 0))
+        Assert.Equal(3 * 3 + 2, lines.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Junctions_RerunReplacesMarks_ViewsNotCoveringTheCrossingGetNone()
+        CrossingRoads()
+        Dim a1 = ModelSpace(Of Alignment)().First().ObjectId
+        Dim late = DirectCast(ProfileView.Create(a1, New Point3d(0, 3000, 0)).GetObject(OpenMode.ForWrite), ProfileView)
+        late.StationStart = 60
+        Dim junctions As New clsAlignmentJunctions
+        junctions.DrawJunctions()
+        junctions.DrawJunctions()
+        Assert.Equal(2, Marks(Of BlockReference)().Count)
+        Assert.Equal(6, Marks(Of DBText)().Count)
+        Assert.All(Marks(Of Line)(), Sub(l) Assert.True(l.StartPoint.Y < 2000))
+        ' The flag block is defined once.
+        Assert.True(DirectCast(Db.BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has("RDVFLAG"))
+    End Sub
 End Class
