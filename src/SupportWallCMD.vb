@@ -51,7 +51,7 @@ Namespace Global.Civil3DIL.Calculation
         ''' difference is straight too: its area is a trapezium, or two triangles where the profiles
         ''' cross.
         ''' </summary>
-        Public Shared Function AreaBetween(ByVal oTop As Profile, ByVal oFoot As Profile, ByVal dStart As Double, ByVal dEnd As Double) As Double
+        Private Shared Function AreaBetween(ByVal oTop As Profile, ByVal oFoot As Profile, ByVal dStart As Double, ByVal dEnd As Double) As Double
             Dim stations As New List(Of Double) From {dStart, dEnd}
             For Each oProf As Profile In {oTop, oFoot}
                 For i As Integer = 0 To oProf.PVIs.Count - 1
