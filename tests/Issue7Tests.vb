@@ -101,30 +101,45 @@ Public Class Issue7Tests
         Return DirectCast(Db.LayerTableId.GetObject(OpenMode.ForRead), LayerTable).Has(name)
     End Function
 
+    ''' <summary>CLElev with the first profile of the given alignments ticked, default text options.</summary>
+    Private Shared Function RunCLElev(check As Integer(), erase_ As Boolean) As List(Of String)
+        Return ShowAndCollectMessages(New frmCLElsv(), Sub(f)
+                                                           Dim frm = DirectCast(f, frmCLElsv)
+                                                           For Each i In check
+                                                               frm.AxisTree.Nodes(i).Nodes(0).Checked = True
+                                                           Next
+                                                           frm.chkErace.Checked = erase_
+                                                           frm.cmdOK.PerformClick()
+                                                       End Sub)
+    End Function
+
+    <Fact>
+    Public Sub CLElev_TextRunsAlongTheRoad_TurnedToReadUpright()
+        Prof(Road("EAST", 0, 0, 100, 0), "P", 0, 1, 100, 1)
+        Prof(Road("NORTH", 0, 0, 0, 60), "P", 0, 1, 60, 1)
+        Prof(Road("WEST", 100, 50, 0, 50), "P", 0, 1, 100, 1)
+        RunCLElev({0, 1, 2}, False)
+        Dim angle = Function(x As Double, y As Double) Texts("SEC-ELEV").Where(Function(t) Math.Abs(t.Position.X - x) < 0.000001 AndAlso Math.Abs(t.Position.Y - y) < 0.000001).Select(Function(t) Math.Round(t.Rotation * 180 / Math.PI) Mod 360).Single()
+        Assert.Equal(0.0, angle(40, -2))
+        Assert.Equal(90.0, angle(2, 40))
+        ' Westward text would read upside down (180): it is turned round; the label sits north of the road, to its right.
+        Assert.Equal(0.0, angle(40, 52))
+    End Sub
+
     <Fact>
     Public Sub CLElev_NothingTicked_SaysSo_EraseOptionReplacesOnlyThatAlignmentsLabels()
         Dim a1 = Road("A1", 0, 0, 100, 0)
         Prof(a1, "P1", 0, 10, 100, 30)
         Dim a2 = Road("A2", 0, 0, 0, 60)
         Prof(a2, "Q1", 0, 5, 60, 11)
-        Dim run = Function(check As Integer(), erase_ As Boolean)
-                      Return ShowAndCollectMessages(New frmCLElsv(), Sub(f)
-                                                                         Dim frm = DirectCast(f, frmCLElsv)
-                                                                         For Each i In check
-                                                                             frm.AxisTree.Nodes(i).Nodes(0).Checked = True
-                                                                         Next
-                                                                         frm.chkErace.Checked = erase_
-                                                                         frm.cmdOK.PerformClick()
-                                                                     End Sub)
-                  End Function
-        Assert.Equal({"Axis and profile not selected"}, run({}, False))
+        Assert.Equal({"Axis and profile not selected"}, RunCLElev({}, False))
         Assert.Empty(Texts("SEC-ELEV"))
-        run({0, 1}, False)
+        RunCLElev({0, 1}, False)
         Assert.Equal(10, Texts("SEC-ELEV").Count)
-        ' Ticking a profile ticks its alignment; the erase option clears the earlier A1 labels only.
-        run({0}, True)
+        ' The erase option clears the earlier A1 labels (by the alignment name in their extended data), not A2's.
+        RunCLElev({0}, True)
         Assert.Equal(10, Texts("SEC-ELEV").Count)
-        run({0}, False)
+        RunCLElev({0}, False)
         Assert.Equal(16, Texts("SEC-ELEV").Count)
     End Sub
 
