@@ -6,6 +6,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inches = 1
         Feet = 2
         Millimeters = 4
+        Centimeters = 5
         Meters = 6
     End Enum
     Public Enum AnnotativeStates
