@@ -157,6 +157,30 @@ Partial Public Class clsCrossSectionAnnotation
 	End Function
 
 	''' <summary>
+	''' Finds the corridor baseline on the sample line's alignment that applies an assembly at the
+	''' sample line's station and draws the top and datum labels from it. oAppli is kept by the caller
+	''' across the sample line's sections, so the labels are drawn once per view.
+	''' </summary>
+	Private Sub WorkWithSection(ByRef SectionID As ObjectId, ByRef tm As Transaction, ByRef btr As BlockTableRecord, ByRef dStation As Double, ByRef Al_ID As ObjectId, ByRef oAppli As AppliedAssembly, ByRef oSecView As SectionView)
+		If oAppli IsNot Nothing Then Return
+		If TryCast(tm.GetObject(SectionID, OpenMode.ForRead), Section) Is Nothing Then Return
+
+		For Each oCorrID As ObjectId In CivilApplication.ActiveDocument.CorridorCollection
+			Dim oCorr As Corridor = tm.GetObject(oCorrID, OpenMode.ForRead)
+			For Each oBl As Baseline In oCorr.Baselines
+				If oBl.AlignmentId = Al_ID Then
+					oAppli = GetAssemblyByBaseLine(dStation, oBl)
+					If oAppli IsNot Nothing Then
+						DrawTopLabels(oSecView, oBl, oAppli, tm, btr)
+						DrawDatumLabels(oSecView, oBl, oAppli, tm, btr)
+						Return
+					End If
+				End If
+			Next
+		Next
+	End Sub
+
+	''' <summary>
 	''' Returns 0.0 when no Top-coded link supplies a point, and 1.0 after drawing.
 	''' </summary>
 	Private Function DrawTopLabels(ByRef oSecView As SectionView, ByRef oBline As Baseline, ByRef SubAss As AppliedAssembly, ByRef tm As Transaction, ByRef btr As BlockTableRecord) As Double

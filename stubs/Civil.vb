@@ -165,19 +165,19 @@ Namespace Autodesk.Civil.DatabaseServices
         End Sub
     End Class
 
-    Public Class CorridorCollection
+    Partial Public Class CorridorCollection
         Inherits ObjectIdList
         Friend Sub New(ids As IEnumerable(Of ObjectId))
             MyBase.New(ids)
         End Sub
     End Class
-    Public Class SubassemblyCollection
+    Partial Public Class SubassemblyCollection
         Inherits ObjectIdList
         Friend Sub New(ids As IEnumerable(Of ObjectId))
             MyBase.New(ids)
         End Sub
     End Class
-    Public Class AssemblyCollection
+    Partial Public Class AssemblyCollection
         Inherits ObjectIdList
         Friend Sub New(ids As IEnumerable(Of ObjectId))
             MyBase.New(ids)

@@ -221,9 +221,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Next
             Next
         End Sub
-        Public Sub IntersectWith(other As Entity, mode As Intersect, points As Point3dCollection, thisGsMarker As Long, otherGsMarker As Long)
-            IntersectWith(other, mode, points, IntPtr.Zero, IntPtr.Zero)
-        End Sub
         Private Shared Function SegmentCrossings(a As Seg, b As Seg, extA As Boolean, extB As Boolean) As List(Of Point3d)
             Dim res As New List(Of Point3d)
             If a.IsArc AndAlso b.IsArc Then

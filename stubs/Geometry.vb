@@ -1,5 +1,6 @@
 ' Stand-in for the CAD host's geometry types (Autodesk.AutoCAD.Geometry): plain value types
 ' that compute for real. Only the members that the plug-in calls are written.
+Imports Autodesk.AutoCAD.Geometry
 Namespace Autodesk.AutoCAD.Geometry
 
     Public Class Tolerance
@@ -8,12 +9,16 @@ Namespace Autodesk.AutoCAD.Geometry
         Public ReadOnly Property EqualVector As Double = 0.000000000001
     End Class
 
+End Namespace
+Namespace Autodesk.AutoCAD.DatabaseServices
     Public Enum Intersect
         OnBothOperands = 0
         ExtendThis = 1
         ExtendArgument = 2
         ExtendBoth = 3
     End Enum
+End Namespace
+Namespace Autodesk.AutoCAD.Geometry
 
     Public Structure Point2d
         Public ReadOnly X As Double
@@ -84,9 +89,9 @@ Namespace Autodesk.AutoCAD.Geometry
     End Structure
 
     Public Structure Point3d
-        Public ReadOnly X As Double
-        Public ReadOnly Y As Double
-        Public ReadOnly Z As Double
+        Public ReadOnly Property X As Double
+        Public ReadOnly Property Y As Double
+        Public ReadOnly Property Z As Double
         Public Sub New(x As Double, y As Double, z As Double)
             Me.X = x : Me.Y = y : Me.Z = z
         End Sub
@@ -360,6 +365,8 @@ Namespace Autodesk.AutoCAD.Geometry
         Inherits System.Collections.ObjectModel.Collection(Of Double)
     End Class
 
+End Namespace
+Namespace Autodesk.AutoCAD.DatabaseServices
     Public Structure Extents3d
         Public ReadOnly Property MinPoint As Point3d
         Public ReadOnly Property MaxPoint As Point3d

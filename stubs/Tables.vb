@@ -151,7 +151,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property XScale As Double = 1
     End Class
 
-    Public Class BlockTableRecord
+    Partial Public Class BlockTableRecord
         Inherits SymbolTableRecord
         Implements IEnumerable
         Public Const ModelSpace As String = "*Model_Space"
@@ -191,7 +191,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    Public Class Entity
+    Partial Public Class Entity
         Inherits DBObject
         Public Property Layer As String = "0"
         Public Property Color As Colors.Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByLayer, 256)

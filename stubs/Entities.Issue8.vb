@@ -1,0 +1,46 @@
+' Stand-in for the host's entity intersections with a projection plane and block record units
+' (Autodesk.AutoCAD.DatabaseServices). The callers only project onto the drawing's XY plane, which is
+' the plan intersection the curves already compute.
+Imports Autodesk.AutoCAD.Geometry
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+    Partial Public Class Entity
+        Public Sub IntersectWith(other As Entity, mode As Intersect, projectionPlane As Plane, points As Point3dCollection, thisGsMarker As IntPtr, otherGsMarker As IntPtr)
+            Dim c = TryCast(Me, Curve)
+            If c IsNot Nothing Then c.IntersectWith(other, mode, points, thisGsMarker, otherGsMarker)
+        End Sub
+    End Class
+
+    Public Enum UnitsValue
+        Undefined = 0
+        Inches = 1
+        Feet = 2
+        Millimeters = 4
+        Centimeters = 5
+        Meters = 6
+    End Enum
+    Public Enum AnnotativeStates
+        NotApplicable = 0
+        [False] = 1
+        [True] = 2
+    End Enum
+
+    Partial Public Class BlockTableRecord
+        Public Property Units As UnitsValue
+        Public Property Annotative As AnnotativeStates = AnnotativeStates.False
+    End Class
+End Namespace
+
+Namespace System.Windows
+    Public Enum MessageBoxResult
+        None = 0
+        OK = 1
+    End Enum
+    ''' <summary>Stand-in for the WPF message box (not available here): the message goes to standard output.</summary>
+    Public Class MessageBox
+        Public Shared Function Show(messageBoxText As String) As MessageBoxResult
+            Console.WriteLine(messageBoxText)
+            Return MessageBoxResult.OK
+        End Function
+    End Class
+End Namespace
