@@ -1,0 +1,213 @@
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.Civil.DatabaseServices
+
+''' <summary>Issue 8: cross-section labels and objects projected onto section views.</summary>
+Public Class Issue8Tests
+    Inherits DrawingTest
+
+    Private alId, profId, surfId, groupId As ObjectId
+
+    ''' <summary>Ground z = 100 + 0.1x + 0.05y; alignment (0,0)-(100,0); profile 100 at 0 to 110 at 100.</summary>
+    Private Sub Site()
+        surfId = TinSurface.Create(Db, "EG")
+        Dim s = DirectCast(surfId.GetObject(OpenMode.ForWrite), TinSurface)
+        Dim pts As New Point3dCollection
+        For Each x In {-10.0, 50.0, 110.0}
+            For Each y In {-40.0, 0.0, 40.0}
+                pts.Add(New Point3d(x, y, 100 + 0.1 * x + 0.05 * y))
+            Next
+        Next
+        s.AddVertices(pts)
+        Dim pl = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)))
+        alId = Alignment.Create(Civil, New PolylineOptions With {.PlineId = pl}, "A1", ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
+        profId = Profile.CreateByLayout("FG", alId, ObjectId.Null, ObjectId.Null, ObjectId.Null)
+        Dim p = DirectCast(profId.GetObject(OpenMode.ForWrite), Profile)
+        p.PVIs.AddPVI(0, 100) : p.PVIs.AddPVI(100, 110)
+        groupId = SampleLineGroup.Create("SLG", alId)
+        Dim g = DirectCast(groupId.GetObject(OpenMode.ForWrite), SampleLineGroup)
+        g.GetSectionSources().First(Function(src) src.SourceId = surfId).IsSampled = True
+    End Sub
+
+    ''' <summary>A sample line across the alignment at x (left end north) and its section view at (vx, 500).</summary>
+    Private Function View(x As Double, vx As Double) As ObjectId
+        Dim sl = SampleLine.Create("SL" & x, groupId, New Point2dCollection({New Point2d(x, 20), New Point2d(x, -20)}))
+        Return SectionView.Create("SV" & x, sl, New Point3d(vx, 500, 0))
+    End Function
+
+    Private Function Sv(id As ObjectId) As SectionView
+        Return DirectCast(id.GetObject(OpenMode.ForRead), SectionView)
+    End Function
+
+    ''' <summary>Closes the message boxes the form raises, keeping their titles.</summary>
+    Private Shared Function CloseMessageBoxes(owner As Form, seen As List(Of String)) As Timer
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                                   If f IsNot owner AndAlso f.Visible Then
+                                       seen.Add(f.Text)
+                                       f.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    ' ---- SYVIREX_Objects2Sections ----
+
+    Private Sub Crossings()
+        AcadUtilsFunctions.CreateLayer("PIPE") : AcadUtilsFunctions.CreateLayer("CABLE") : AcadUtilsFunctions.CreateLayer("OTHER")
+        AddEntity(New Line(New Point3d(10, 10, 0), New Point3d(90, 10, 0)) With {.Layer = "PIPE"})
+        AddEntity(New Line(New Point3d(10, -8, 0), New Point3d(90, -8, 0)) With {.Layer = "CABLE"})
+        AddEntity(New Line(New Point3d(10, 5, 0), New Point3d(90, 5, 0)) With {.Layer = "OTHER"})
+    End Sub
+
+    Private Sub RunObj2Sections(layers As String(), offsetText As String, ParamArray answers As String())
+        Answer(answers)
+        ShowAndDo(New frmObj2Sections, Sub(f)
+                                           Dim frm = DirectCast(f, frmObj2Sections)
+                                           frm.TabControl1.SelectedTab = frm.TabPage_Section
+                                           For i = 0 To frm.lstLayers.Items.Count - 1
+                                               frm.lstLayers.SetItemChecked(i, layers.Contains(frm.lstLayers.Items(i).ToString()))
+                                           Next
+                                           frm.tb_Offset_Section.Text = offsetText
+                                           frm.cdmOK.PerformClick()
+                                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Objects2Sections_MarksCrossingsAtSurfaceElevationPlusOffset()
+        Site() : Crossings()
+        Dim v1 = View(30, 0), v2 = View(60, 100)
+        RunObj2Sections({"PIPE", "CABLE"}, "0.5", Handle(v1) & " " & Handle(v2))
+        Dim blocks = ModelSpace(Of BlockReference)()
+        Assert.Equal(4, blocks.Count)
+        ' Offsets along the line: PIPE at y=10 is 10 left of the alignment, CABLE at y=-8 is 8 right.
+        For Each c In {New With {.V = v1, .X = 30.0}, New With {.V = v2, .X = 60.0}}
+            For Each o In {New With {.Off = -10.0, .Y = 10.0, .L = "PIPE"}, New With {.Off = 8.0, .Y = -8.0, .L = "CABLE"}}
+                Dim x, y As Double
+                Sv(c.V).FindXYAtOffsetAndElevation(o.Off, 100 + 0.1 * c.X + 0.05 * o.Y + 0.5, x, y)
+                Assert.Single(blocks, Function(b) b.Layer = o.L AndAlso b.Position.DistanceTo(New Point3d(x, y, 0)) < 0.000001)
+            Next
+        Next
+        Dim texts = ModelSpace(Of DBText)()
+        Assert.Equal({"CABLE", "CABLE", "PIPE", "PIPE"}, texts.Select(Function(t) t.TextString).OrderBy(Function(s) s).ToArray())
+        ' View at x=30 spans offsets -20..20, elevations 102..104 drawn from (0,500).
+        Dim sx, sy As Double
+        Sv(v1).FindXYAtOffsetAndElevation(-10, 104, sx, sy)
+        Assert.Equal(10, sx, 9) : Assert.Equal(502, sy, 9)
+    End Sub
+
+    <Fact>
+    Public Sub Objects2Sections_RerunErasesOnlyThatLayersMarkers_UserElevation()
+        Site() : Crossings()
+        Dim v1 = View(30, 0)
+        RunObj2Sections({"PIPE", "CABLE"}, "0", Handle(v1))
+        Answer(Handle(v1))
+        ShowAndDo(New frmObj2Sections, Sub(f)
+                                           Dim frm = DirectCast(f, frmObj2Sections)
+                                           frm.TabControl1.SelectedTab = frm.TabPage_Section
+                                           frm.lstLayers.SetItemChecked(frm.lstLayers.Items.IndexOf("PIPE"), True)
+                                           frm.chkUserElevationSection.Checked = True
+                                           Assert.False(frm.chkUseSectionSurfaceElev.Checked)
+                                           frm.tb_UserElevationSection.Text = "103.25"
+                                           frm.cdmOK.PerformClick()
+                                       End Sub)
+        Dim blocks = ModelSpace(Of BlockReference)()
+        Assert.Equal(2, blocks.Count)
+        Dim x, y As Double
+        Sv(v1).FindXYAtOffsetAndElevation(-10, 103.25, x, y)
+        Assert.Single(blocks, Function(b) b.Layer = "PIPE" AndAlso b.Position.DistanceTo(New Point3d(x, y, 0)) < 0.000001)
+        Sv(v1).FindXYAtOffsetAndElevation(8, 103 - 0.4, x, y)
+        Assert.Single(blocks, Function(b) b.Layer = "CABLE" AndAlso b.Position.DistanceTo(New Point3d(x, y, 0)) < 0.000001)
+    End Sub
+
+    <Fact>
+    Public Sub Objects2Sections_NoLayerOrNoViewDrawsNothing()
+        Site() : Crossings()
+        Dim v1 = View(30, 0)
+        Dim seen As New List(Of String)
+        Dim frm As New frmObj2Sections
+        Dim t = CloseMessageBoxes(frm, seen)
+        ShowAndDo(frm, Sub(f)
+                           frm.TabControl1.SelectedTab = frm.TabPage_Section
+                           frm.cmdUnsel.PerformClick()
+                           frm.cdmOK.PerformClick()
+                           Assert.True(frm.Visible)
+                       End Sub)
+        t.Stop()
+        ' The message box ("Select layer(s) before") carries the form's title, and the form stays open.
+        Assert.Equal({frm.Text}, seen)
+        RunObj2Sections({"PIPE"}, "0", "")
+        Assert.Empty(ModelSpace(Of BlockReference)())
+    End Sub
+
+    ' ---- SYVIREX_CrossSectionLabels ----
+
+    ''' <summary>A corridor on A1/FG applying, every 25, lanes 3.5 wide at -2% coded Top and a datum 8 wide 0.5 below.</summary>
+    Private Sub MakeCorridor()
+        Dim sa = Civil.SubassemblyCollection.ImportStockSubassembly("Lanes", "BasicLane", Point3d.Origin)
+        Dim lanes = DirectCast(sa.GetObject(OpenMode.ForWrite), Subassembly)
+        Dim left As New Link, right As New Link, datum As New Link
+        left.Codes.Add("Top") : left.Points.Add(New Point2d(-3.5, -0.07)) : left.Points.Add(New Point2d(0, 0))
+        right.Codes.Add("TOP") : right.Points.Add(New Point2d(0, 0)) : right.Points.Add(New Point2d(3.5, -0.07))
+        datum.Codes.Add("Datum") : datum.Points.Add(New Point2d(-4, -0.5)) : datum.Points.Add(New Point2d(4, -0.5))
+        lanes.Links.AddRange({left, right, datum})
+        Dim asm = Civil.AssemblyCollection.Add("Road", Point3d.Origin)
+        DirectCast(asm.GetObject(OpenMode.ForWrite), Assembly).AddSubassembly(sa)
+        Dim c = DirectCast(Civil.CorridorCollection.Add("C1").GetObject(OpenMode.ForWrite), Corridor)
+        c.Baselines.Add("BL", alId, profId).BaselineRegions.Add("R", asm, 0, 100)
+    End Sub
+
+    ''' <summary>As the command: pick the views, type the scale, draw at scale/1000.</summary>
+    Private Function Labels(ParamArray answers As String()) As Integer
+        Answer(answers)
+        Dim ed = acd.ed()
+        Dim sel = ed.GetSelection(New PromptSelectionOptions With {.MessageForAdding = "Select Section View objects to annotation: "})
+        If sel.Status <> PromptStatus.OK Then Return -1
+        Dim pdr = ed.GetDouble(New PromptDoubleOptions("Annotation scale (100,200,...) :"))
+        Dim a As New clsCrossSectionAnnotation With {.dScale = pdr.Value * 0.001, .oSelSet = sel.Value}
+        Return a.DrawAnnotation()
+    End Function
+
+    Private Function TextsOf(view As ObjectId) As List(Of DBText)
+        Return ModelSpace(Of DBText)().Where(Function(t) t.XData IsNot Nothing AndAlso t.XData.AsArray()(1).Value.ToString() = Handle(view)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub CrossSectionLabels_LabelDistancesElevationsAndGradesPerView()
+        Site() : MakeCorridor()
+        Dim v25 = View(25, 0), v75 = View(75, 100)
+        Assert.Equal(2, Labels(Handle(v25) & " " & Handle(v75), "200"))
+        For Each c In {New With {.V = v25, .Z = 102.5}, New With {.V = v75, .Z = 107.5}}
+            Dim s = TextsOf(c.V).Select(Function(t) t.TextString).ToList()
+            ' Top band: two 3.50 spans, elevations of the three top points, two -2% grades; datum: one 8.00 span.
+            Assert.Equal(2, s.Where(Function(x) x = "3.50").Count())
+            Assert.Equal(1, s.Where(Function(x) x = "8.00").Count())
+            Assert.Equal(1, s.Where(Function(x) x = c.Z.ToString("0.00")).Count())
+            Assert.Equal(2, s.Where(Function(x) x = (c.Z - 0.07).ToString("0.00")).Count())
+            Assert.Equal(2, s.Where(Function(x) x = (c.Z - 0.5).ToString("0.00")).Count())
+            Assert.Equal(2, s.Where(Function(x) x = (2.0).ToString("0.00") & "%").Count())
+            Assert.All(TextsOf(c.V), Sub(t) Assert.Equal(0.38, t.Height, 9))
+        Next
+        Assert.Equal(4, ModelSpace(Of BlockReference)().Count)
+        Assert.Contains(ModelSpace(Of DBText)(), Function(t) t.Layer = "SECANNOT-TOP")
+        Assert.Contains(ModelSpace(Of DBText)(), Function(t) t.Layer = "SECANNOT-DATUM")
+    End Sub
+
+    <Fact>
+    Public Sub CrossSectionLabels_RerunReplacesAndOffStationOrOtherObjectsAreSkipped()
+        Site() : MakeCorridor()
+        Dim v25 = View(25, 0), v40 = View(40, 100)
+        Dim other = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(1, 1, 0)))
+        Assert.Equal(1, Labels(Handle(v25) & " " & Handle(other), "200"))
+        Dim n = ModelSpace(Of Autodesk.AutoCAD.DatabaseServices.Entity)().Count
+        ' Station 40 has no applied assembly (corridor every 25): counted, nothing drawn.
+        Assert.Equal(2, Labels(Handle(v25) & " " & Handle(v40), "500"))
+        Assert.Equal(n, ModelSpace(Of Autodesk.AutoCAD.DatabaseServices.Entity)().Count)
+        Assert.Empty(TextsOf(v40))
+        Assert.All(TextsOf(v25), Sub(t) Assert.Equal(0.95, t.Height, 9))
+        Assert.Equal(-1, Labels(""))
+        Assert.Equal(0, New clsCrossSectionAnnotation().DrawAnnotation())
+    End Sub
+End Class
