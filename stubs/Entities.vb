@@ -208,7 +208,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return GetFirstDerivative(GetParameterAtPoint(p))
         End Function
         ''' <summary>Plan intersections of two curves' segments; an extended operand's straight ends run on without limit.</summary>
-        Public Sub IntersectWith(other As Entity, mode As Intersect, points As Point3dCollection, thisGsMarker As IntPtr, otherGsMarker As IntPtr)
+        Public Overloads Sub IntersectWith(other As Entity, mode As Intersect, points As Point3dCollection, thisGsMarker As IntPtr, otherGsMarker As IntPtr)
             Dim c = TryCast(other, Curve)
             If c Is Nothing Then Return
             Dim extThis = mode = Intersect.ExtendThis OrElse mode = Intersect.ExtendBoth
@@ -223,6 +223,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
         Private Shared Function SegmentCrossings(a As Seg, b As Seg, extA As Boolean, extB As Boolean) As List(Of Point3d)
             Dim res As New List(Of Point3d)
+            ' A vertical piece (a point in plan) meets the other piece where that passes under it, at its height.
+            If a.Chord < 0.000000001 AndAlso a.P0.Z <> a.P1.Z Then
+                Dim q = b.PointAt(b.ClosestT(a.P0, extB AndAlso Not b.IsArc))
+                If (q.X - a.P0.X) ^ 2 + (q.Y - a.P0.Y) ^ 2 < 0.000000000001 AndAlso (extA OrElse (q.Z >= Math.Min(a.P0.Z, a.P1.Z) AndAlso q.Z <= Math.Max(a.P0.Z, a.P1.Z))) Then res.Add(q)
+                Return res
+            End If
+            If b.Chord < 0.000000001 AndAlso b.P0.Z <> b.P1.Z Then Return SegmentCrossings(b, a, extB, extA)
             If a.IsArc AndAlso b.IsArc Then
                 ' Arc against arc: sample the first arc finely and refine crossings of the second's circle.
                 Dim n = 256

@@ -142,6 +142,36 @@ Public Class Issue8Tests
         Assert.Empty(ModelSpace(Of BlockReference)())
     End Sub
 
+    <Fact>
+    Public Sub Objects2Sections_ToProfileView_AtCrossingHeightOrProfilePlusOffset()
+        Site()
+        AcadUtilsFunctions.CreateLayer("PIPE")
+        AddEntity(New Line(New Point3d(40, -10, 95), New Point3d(40, 10, 97)) With {.Layer = "PIPE"})
+        AddEntity(New Line(New Point3d(70, -10, 90), New Point3d(70, 10, 92)) With {.Layer = "PIPE"})
+        Dim pv = ProfileView.Create(alId, New Point3d(0, 800, 0))
+        Dim run = Sub(useProfile As Boolean)
+                      Answer(Handle(pv))
+                      ShowAndDo(New frmObj2Sections, Sub(f)
+                                                         Dim frm = DirectCast(f, frmObj2Sections)
+                                                         frm.lstLayers.SetItemChecked(frm.lstLayers.Items.IndexOf("PIPE"), True)
+                                                         frm.chkProfileElevation.Checked = useProfile
+                                                         frm.tb_Offset_Profile.Text = "1"
+                                                         frm.cmd2Profile.PerformClick()
+                                                     End Sub)
+                  End Sub
+        Dim at = Function(sta As Double, elev As Double)
+                     Dim x, y As Double
+                     DirectCast(pv.GetObject(OpenMode.ForRead), ProfileView).FindXYAtStationAndElevation(sta, elev, x, y)
+                     Return New Point3d(x, y, 0)
+                 End Function
+        ' Neither option: the height where each object crosses the alignment.
+        run(False)
+        Assert.Equal({at(40, 96), at(70, 91)}, ModelSpace(Of BlockReference)().Select(Function(b) b.Position).OrderBy(Function(p) p.X).ToArray())
+        ' Profile FG (100 to 110) plus 1; the earlier markers are erased.
+        run(True)
+        Assert.Equal({at(40, 105), at(70, 108)}, ModelSpace(Of BlockReference)().Select(Function(b) b.Position).OrderBy(Function(p) p.X).ToArray())
+    End Sub
+
     ' ---- SYVIREX_CrossSectionLabels ----
 
     ''' <summary>A corridor on A1/FG applying, every 25, lanes 3.5 wide at -2% coded Top and a datum 8 wide 0.5 below.</summary>

@@ -1,5 +1,5 @@
 ' Stand-in for the host's profile views (Autodesk.Civil.DatabaseServices), only the members that
-' frmObj2Sections reads: a grid from Location, one drawing unit per station and per elevation unit,
+' frmObj2Sections reads and Create: a grid from Location, one drawing unit per station and per elevation unit,
 ' spanning the alignment and the elevations of its profiles.
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -10,6 +10,10 @@ Namespace Autodesk.Civil.DatabaseServices
         Inherits Entity
         Public Property AlignmentId As ObjectId
         Public Property Location As Point3d
+        Public Shared Function Create(alignmentId As ObjectId, insertPosition As Point3d) As ObjectId
+            Dim al = DirectCast(alignmentId.GetObject(OpenMode.ForRead), Alignment)
+            Return alignmentId.Database.ModelSpace().AppendEntity(New ProfileView With {.Name = al.Name & " PV", .AlignmentId = alignmentId, .Location = insertPosition})
+        End Function
         Private ReadOnly Property Align As Alignment
             Get
                 Return DirectCast(AlignmentId.GetObject(OpenMode.ForRead), Alignment)
