@@ -175,14 +175,14 @@ Public Class Issue8Tests
     ' ---- SYVIREX_CrossSectionLabels ----
 
     ''' <summary>A corridor on A1/FG applying, every 25, lanes 3.5 wide at -2% coded Top and a datum 8 wide 0.5 below.</summary>
-    Private Sub MakeCorridor()
+    Private Sub MakeCorridor(ParamArray extra As Link())
         Dim sa = Civil.SubassemblyCollection.ImportStockSubassembly("Lanes", "BasicLane", Point3d.Origin)
         Dim lanes = DirectCast(sa.GetObject(OpenMode.ForWrite), Subassembly)
         Dim left As New Link, right As New Link, datum As New Link
         left.Codes.Add("Top") : left.Points.Add(New Point2d(-3.5, -0.07)) : left.Points.Add(New Point2d(0, 0))
         right.Codes.Add("TOP") : right.Points.Add(New Point2d(0, 0)) : right.Points.Add(New Point2d(3.5, -0.07))
         datum.Codes.Add("Datum") : datum.Points.Add(New Point2d(-4, -0.5)) : datum.Points.Add(New Point2d(4, -0.5))
-        lanes.Links.AddRange({left, right, datum})
+        lanes.Links.AddRange({left, right, datum}) : lanes.Links.AddRange(extra)
         Dim asm = Civil.AssemblyCollection.Add("Road", Point3d.Origin)
         DirectCast(asm.GetObject(OpenMode.ForWrite), Assembly).AddSubassembly(sa)
         Dim c = DirectCast(Civil.CorridorCollection.Add("C1").GetObject(OpenMode.ForWrite), Corridor)
@@ -211,7 +211,7 @@ Public Class Issue8Tests
         Assert.Equal(2, Labels(Handle(v25) & " " & Handle(v75), "200"))
         For Each c In {New With {.V = v25, .Z = 102.5}, New With {.V = v75, .Z = 107.5}}
             Dim s = TextsOf(c.V).Select(Function(t) t.TextString).ToList()
-            ' Top band: two 3.50 spans, elevations of the three top points, two -2% grades; datum: one 8.00 span.
+            ' Top band: two 3.50 spans, the three top points' elevations, two -2% grades; datum: one 8.00 span, two elevations.
             Assert.Equal(2, s.Where(Function(x) x = "3.50").Count())
             Assert.Equal(1, s.Where(Function(x) x = "8.00").Count())
             Assert.Equal(1, s.Where(Function(x) x = c.Z.ToString("0.00")).Count())
@@ -223,6 +223,24 @@ Public Class Issue8Tests
         Assert.Equal(4, ModelSpace(Of BlockReference)().Count)
         Assert.Contains(ModelSpace(Of DBText)(), Function(t) t.Layer = "SECANNOT-TOP")
         Assert.Contains(ModelSpace(Of DBText)(), Function(t) t.Layer = "SECANNOT-DATUM")
+    End Sub
+
+    <Fact>
+    Public Sub CrossSectionLabels_GradesOver10PercentAsRatiosWithoutArrow()
+        Site()
+        Dim slope = Function(a As Point2d, b As Point2d)
+                        Dim l As New Link
+                        l.Codes.Add("Top") : l.Points.Add(a) : l.Points.Add(b)
+                        Return l
+                    End Function
+        ' Daylight 1 down over 2 on the left (50%) and 1 down over 0.5 on the right (200%).
+        MakeCorridor(slope(New Point2d(-5.5, -1.07), New Point2d(-3.5, -0.07)), slope(New Point2d(3.5, -0.07), New Point2d(4, -1.07)))
+        Dim v = View(50, 0)
+        Assert.Equal(1, Labels(Handle(v), "100"))
+        Dim s = TextsOf(v).Select(Function(t) t.TextString).ToList()
+        Assert.Contains("1:2", s) : Assert.Contains("2:1", s)
+        Assert.Equal(2, s.Where(Function(x) x = (2.0).ToString("0.00") & "%").Count())
+        Assert.Equal(2, ModelSpace(Of BlockReference)().Count)
     End Sub
 
     <Fact>
