@@ -16,16 +16,12 @@ Namespace Autodesk.Civil.DatabaseServices
     End Class
 
     Partial Public Class Corridor
-        Public ReadOnly Property Baselines As New BaselineCollection(Me)
+        Public ReadOnly Property Baselines As New BaselineCollection
     End Class
 
     Public Class BaselineCollection
         Inherits List(Of Baseline)
         Implements IDisposable
-        Private ReadOnly owner As Corridor
-        Friend Sub New(c As Corridor)
-            owner = c
-        End Sub
         Public Overloads Function Add(baselineName As String, alignmentId As ObjectId, profileId As ObjectId) As Baseline
             Dim b As New Baseline With {.Name = baselineName, .AlignmentId = alignmentId, .ProfileId = profileId}
             MyBase.Add(b)
@@ -39,7 +35,7 @@ Namespace Autodesk.Civil.DatabaseServices
         Public Property Name As String = ""
         Public Property AlignmentId As ObjectId
         Public Property ProfileId As ObjectId
-        Public ReadOnly Property BaselineRegions As New BaselineRegionCollection(Me)
+        Public ReadOnly Property BaselineRegions As New BaselineRegionCollection
         ''' <summary>All stations where an assembly is applied, ascending.</summary>
         Public Function SortedStations() As Double()
             Return BaselineRegions.SelectMany(Function(r) r.SortedStations()).Distinct().OrderBy(Function(s) s).ToArray()
@@ -62,10 +58,6 @@ Namespace Autodesk.Civil.DatabaseServices
     Public Class BaselineRegionCollection
         Inherits List(Of BaselineRegion)
         Implements IDisposable
-        Private ReadOnly owner As Baseline
-        Friend Sub New(b As Baseline)
-            owner = b
-        End Sub
         Public Overloads Function Add(regionName As String, assemblyId As ObjectId, startStation As Double, endStation As Double) As BaselineRegion
             Dim r As New BaselineRegion With {.Name = regionName, .AssemblyId = assemblyId, .StartStation = startStation, .EndStation = endStation}
             MyBase.Add(r)

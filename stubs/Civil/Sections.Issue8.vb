@@ -55,9 +55,6 @@ Namespace Autodesk.Civil.DatabaseServices
             Next
             Return res
         End Function
-        Public Function GetSampleLineIds() As ObjectIdCollection
-            Return New ObjectIdCollection(Database.AllObjects().OfType(Of SampleLine)().Where(Function(l) l.GroupId = ObjectId).Select(Function(l) l.ObjectId).ToArray())
-        End Function
     End Class
 
     Public Enum SampleLineVertexSideType
