@@ -1,4 +1,4 @@
-' Stand-in for the host's entity intersections with a projection plane and block record units
+' Stand-in for the host's entity intersections with a projection plane
 ' (Autodesk.AutoCAD.DatabaseServices). The callers only project onto the drawing's XY plane, which is
 ' the plan intersection the curves already compute; an alignment takes part along its pieces.
 Imports Autodesk.AutoCAD.Geometry
@@ -25,25 +25,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overrides Function Segments() As List(Of Seg)
             Return al.Pieces.ToList()
         End Function
-    End Class
-
-    Public Enum UnitsValue
-        Undefined = 0
-        Inches = 1
-        Feet = 2
-        Millimeters = 4
-        Centimeters = 5
-        Meters = 6
-    End Enum
-    Public Enum AnnotativeStates
-        NotApplicable = 0
-        [False] = 1
-        [True] = 2
-    End Enum
-
-    Partial Public Class BlockTableRecord
-        Public Property Units As UnitsValue
-        Public Property Annotative As AnnotativeStates = AnnotativeStates.False
     End Class
 End Namespace
 
