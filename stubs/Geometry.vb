@@ -78,9 +78,9 @@ Namespace Autodesk.AutoCAD.Geometry
     End Structure
 
     Public Structure Point3d
-        Public ReadOnly X As Double
-        Public ReadOnly Y As Double
-        Public ReadOnly Z As Double
+        Public ReadOnly Property X As Double
+        Public ReadOnly Property Y As Double
+        Public ReadOnly Property Z As Double
         Public Sub New(x As Double, y As Double, z As Double)
             Me.X = x : Me.Y = y : Me.Z = z
         End Sub
