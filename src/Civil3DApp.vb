@@ -85,6 +85,45 @@ Public Class Civil3DApp
     End Function
 
     ''' <summary>
+    ''' Lists the names of the surfaces of one type (-1: every type) in combo and selects the first.
+    ''' </summary>
+    Public Shared Sub fFillSurfacesCombo(ByVal combo As ComboBox, ByVal sType As Autodesk.Civil.SurfaceType)
+
+        combo.Items.Clear()
+        Dim CurTrans As Transaction = Nothing
+        Dim IsOuterTransaction As Boolean = False
+
+        Try
+
+            If Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.TopTransaction IsNot Nothing Then
+                CurTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.TopTransaction
+            Else
+                CurTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
+                IsOuterTransaction = True
+            End If
+
+            Using CurTrans
+                For Each surfId As ObjectId In CivilApplication.ActiveDocument.GetSurfaceIds
+                    Dim oSurf As Autodesk.Civil.DatabaseServices.Surface = TryCast(surfId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
+                    ' The type's name with "Surface" after it is the class name: Tin gives TinSurface.
+                    If oSurf IsNot Nothing AndAlso (sType = -1 OrElse oSurf.GetType().Name = sType.ToString() & "Surface") Then
+                        combo.Items.Add(oSurf.Name)
+                    End If
+                Next
+
+                If IsOuterTransaction = True Then CurTrans.Abort()
+
+            End Using
+
+        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+
+        End Try
+
+        If combo.Items.Count > 0 Then combo.SelectedIndex = 0
+
+    End Sub
+
+    ''' <summary>
     ''' Builds a TIN surface named SurfaceName from an optional point file, an optional breakline
     ''' file and an optional boundary. Any surface already using that name is erased first, so the
     ''' call replaces it rather than adding a second one.

@@ -213,7 +213,7 @@ Friend Class frmSurfaceFromDISREG
             bw2.Close()
             ' The message appears only when at least one record had a negative code.
             If vExistBou Then
-                System.Windows.MessageBox.Show("Boundary file created: " & outFileBou)
+                System.Windows.Forms.MessageBox.Show("Boundary file created: " & outFileBou)
             End If
             disFile = outFileChar
             aNoBreaks = True

@@ -26,8 +26,8 @@ Namespace Autodesk.Civil
 
     Public Enum SurfaceBoundaryType
         Outer = 0
-        Hide = 1
-        Show = 2
+        Show = 1
+        Hide = 2
         DataClip = 3
     End Enum
     Public Enum AreaUnitType

@@ -355,7 +355,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     Public Class HostApplicationServices
+        Private Shared working As Database
+        ''' <summary>The drawing worked on: the active document's, unless one was set.</summary>
         Public Shared Property WorkingDatabase As Database
+            Get
+                Return If(working, ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database)
+            End Get
+            Set(value As Database)
+                working = value
+            End Set
+        End Property
         Public Shared ReadOnly Property Current As New HostApplicationServices
         ''' <summary>Looks for the file as given, then beside the drawing.</summary>
         Public Function FindFile(fileName As String, db As Database, hint As FindFileHint) As String

@@ -151,7 +151,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property XScale As Double = 1
     End Class
 
-    Public Class BlockTableRecord
+    Partial Public Class BlockTableRecord
         Inherits SymbolTableRecord
         Implements IEnumerable
         Public Const ModelSpace As String = "*Model_Space"

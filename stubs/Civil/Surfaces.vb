@@ -63,18 +63,20 @@ Namespace Autodesk.Civil.DatabaseServices
             surface = s
         End Sub
         ''' <summary>
-        ''' Reads breaklines written as fixed columns: X in 11-20, Y in 21-30, Z in 31-40 and a line
-        ''' code in 41-43; consecutive rows with one code make one breakline.
+        ''' Reads a breakline file (FLT): each line holds X Y Z separated by spaces; a line that
+        ''' starts with "S" starts a new breakline, the others continue the current one.
         ''' </summary>
         Public Sub AddBreaklinesFromFile(fileName As String)
-            Dim code As String = Nothing, cur As List(Of Point3d) = Nothing
+            Dim cur As List(Of Point3d) = Nothing
             For Each line In IO.File.ReadAllLines(fileName)
-                If line.Length < 40 Then Continue For
-                Dim c = If(line.Length >= 43, line.Substring(40, 3), line.Substring(40))
-                If c <> code OrElse cur Is Nothing Then
-                    cur = New List(Of Point3d) : surface.Breaklines.Add(cur) : code = c
+                Dim starts = line.StartsWith("S", StringComparison.OrdinalIgnoreCase)
+                Dim t = If(starts, line.Substring(1), line).Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                Dim v(2) As Double
+                If t.Length < 3 OrElse Not Enumerable.Range(0, 3).All(Function(i) Double.TryParse(t(i), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v(i))) Then Continue For
+                If starts OrElse cur Is Nothing Then
+                    cur = New List(Of Point3d) : surface.Breaklines.Add(cur)
                 End If
-                cur.Add(New Point3d(Val(line.Substring(10, 10)), Val(line.Substring(20, 10)), Val(line.Substring(30, 10))))
+                cur.Add(New Point3d(v(0), v(1), v(2)))
             Next
             surface.Breaklines.RemoveAll(Function(b) b.Count < 2)
         End Sub
@@ -241,14 +243,19 @@ Namespace Autodesk.Civil.DatabaseServices
             If Not c.Closed Then pts.Add(c.EndPoint)
             Return pts
         End Function
-        ''' <summary>Whether (x, y) lies within the outer/clip boundaries and outside hide boundaries.</summary>
+        ''' <summary>
+        ''' Whether (x, y) lies within the outer/clip boundaries and is not hidden: boundaries apply
+        ''' in the order added, a hide boundary hiding and a later show boundary showing again.
+        ''' </summary>
         Friend Function WithinBoundaries(x As Double, y As Double) As Boolean
+            Dim shown = True
             For Each b In BoundariesDefinition.Items
                 Dim inside = TinMath.Inside(b.Polygon, x, y)
-                If b.BoundaryType = SurfaceBoundaryType.Hide AndAlso inside Then Return False
+                If b.BoundaryType = SurfaceBoundaryType.Hide AndAlso inside Then shown = False
+                If b.BoundaryType = SurfaceBoundaryType.Show AndAlso inside Then shown = True
                 If (b.BoundaryType = SurfaceBoundaryType.Outer OrElse b.BoundaryType = SurfaceBoundaryType.DataClip) AndAlso Not inside Then Return False
             Next
-            Return True
+            Return shown
         End Function
         Public Overrides Function Clone() As Object
             Dim c = DirectCast(MyBase.Clone(), Surface)
@@ -345,6 +352,7 @@ Namespace Autodesk.Civil.DatabaseServices
             Return New TinSurfaceTriangleCollection(triangleList)
         End Function
         Public Overrides Function FindElevationAtXY(x As Double, y As Double) As Double
+            If Not WithinBoundaries(x, y) Then Throw New PointNotOnEntityException("The point is outside the surface.")
             For Each t In triangleList
                 Dim z = t.ElevationAt(x, y)
                 If Not Double.IsNaN(z) Then Return z
