@@ -356,13 +356,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class HostApplicationServices
         Private Shared working As Database
-        ''' <summary>The drawing worked on: the active document's, unless one was set.</summary>
+        ''' <summary>The drawing worked on: the active document's, unless another one was set.</summary>
         Public Shared Property WorkingDatabase As Database
             Get
                 Return If(working, ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database)
             End Get
             Set(value As Database)
-                working = value
+                working = If(value Is ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database, Nothing, value)
             End Set
         End Property
         Public Shared ReadOnly Property Current As New HostApplicationServices

@@ -154,8 +154,10 @@ Public Class Issue5Tests
             End Sub)
         Assert.Equal({"Design Surface Name not specified !"}, messages)
         Assert.Empty(ModelSpace(Of BlockReference)())
+        Answer("30")
         run(Sub(frm)
-                frm.txtAng.Text = "30"
+                frm.cmdPickAngle.PerformClick()
+                Assert.Equal((30.0).ToString("0.00"), frm.txtAng.Text)
                 frm.Command1.PerformClick()
             End Sub)
         Assert.All(Labels("FG-L"), Sub(b) Assert.Equal(Math.PI / 6, b.Rotation, 9))
