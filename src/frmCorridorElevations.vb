@@ -42,7 +42,7 @@ Friend Class frmCorridorElevations
         bLoaded = False
         lstCorridor.Items().Clear()
         oList1 = lstCorridor
-        Civil3DApp.fFillCorridorComboList(oList1)
+        fFillCorridorComboList(oList1)
         lstCorridor = oList1
         fillLinkCodes()
         fillSubAssNames()
@@ -57,8 +57,8 @@ Friend Class frmCorridorElevations
         Inc_comboLinkCodes.Items().Clear()
         Exc_comboLinkCodes.Items().Clear()
 
-        Civil3DApp.fCorridorLinksCodes(Inc_comboLinkCodes)
-        Civil3DApp.fCorridorLinksCodes(Exc_comboLinkCodes)
+        fCorridorLinksCodes(Inc_comboLinkCodes)
+        fCorridorLinksCodes(Exc_comboLinkCodes)
         Exc_comboLinkCodes.Items.Add("<None>")
 
         Dim idx As Integer
@@ -543,16 +543,16 @@ Friend Class frmCorridorElevations
     Private Sub fillSubAssNames()
         Inc_ListSubAss.Items.Clear()
         ' False matches the checkbox's unchecked default.
-        Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, False)
+        fSubAssembliesNames(Inc_ListSubAss, False)
     End Sub
 
     Private Sub chkSubFullNames_CheckedChanged(sender As Object, e As EventArgs) Handles chkSubFullNames.CheckedChanged
         If bLoaded = True Then
             Inc_ListSubAss.Items.Clear()
             If chkSubFullNames.Checked = True Then
-                Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, True)
+                fSubAssembliesNames(Inc_ListSubAss, True)
             Else
-                Civil3DApp.fSubAssembliesNames(Inc_ListSubAss, False)
+                fSubAssembliesNames(Inc_ListSubAss, False)
             End If
         End If
     End Sub

@@ -72,7 +72,7 @@ Friend Class frmPLine2Plof
 
     Private Sub frmPLine2Plof_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
         Me.Icon = My.Resources.LorriTo_Icon
-        Call Civil3DApp.fAlignmentComboList(comboAxis)
+        Call fAlignmentComboList(comboAxis)
         bLoaded = True
     End Sub
 
@@ -85,7 +85,7 @@ Friend Class frmPLine2Plof
             Dim oAlign As Alignment = Nothing
             ' The alignment is fetched again for each polyline and opened for write, because a new
             ' profile is added to it.
-            oAlign = Civil3DApp.fReadAlignment(sAlignName, OpenMode.ForWrite)
+            oAlign = fReadAlignment(sAlignName, OpenMode.ForWrite)
             If oAlign Is Nothing Then
                 MsgBox("Can't read " & sAlignName & " alignment", MsgBoxStyle.OkOnly, Me.Text)
                 Exit Sub
