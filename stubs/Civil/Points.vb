@@ -68,7 +68,7 @@ Namespace Autodesk.Civil.DatabaseServices
     End Class
 
     ''' <summary>A named group of points: numbers listed or taken by raw description (wildcards), or all points.</summary>
-    Partial Public Class PointGroup
+    Public Class PointGroup
         Inherits DBObject
         Public Property Name As String = ""
         Public Property IncludeAll As Boolean
@@ -85,6 +85,11 @@ Namespace Autodesk.Civil.DatabaseServices
             nums.Sort()
             Return nums.ToArray()
         End Function
+        Public ReadOnly Property PointsCount As Integer
+            Get
+                Return GetPointNumbers().Length
+            End Get
+        End Property
     End Class
 
     Public Class PointGroupCollection

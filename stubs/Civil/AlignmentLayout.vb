@@ -1,4 +1,4 @@
-' Stand-in for the host's alignment members used by the points-along-alignment tools (issue 6):
+' Stand-in for the host's alignment members used by the points-along-alignment tools:
 ' station/offset and point location with a tolerance and a bearing, alignments made from
 ' polylines by style names, and the alignment style settings.
 Imports Autodesk.AutoCAD.DatabaseServices
