@@ -355,27 +355,25 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Function GetCorner(options As PromptCornerOptions) As PromptPointResult
             Return GetPoint(options)
         End Function
-        ''' <summary>The angle is typed in degrees, counter-clockwise from the X axis, and returned in radians.</summary>
-        Public Function GetAngle(options As PromptAngleOptions) As PromptDoubleResult
-            Dim a = ReadAnswer(options.Message)
-            If a Is Nothing Then Return New PromptDoubleResult(NoAnswer(options.AllowNone, a), 0)
+        ''' <summary>A number as typed, times factor; no answer gives the default.</summary>
+        Private Function ReadDouble(message As String, allowNone As Boolean, defaultValue As Double, factor As Double) As PromptDoubleResult
+            Dim a = ReadAnswer(message)
+            If a Is Nothing Then Return New PromptDoubleResult(NoAnswer(allowNone, a), defaultValue)
             Try
-                Return New PromptDoubleResult(PromptStatus.OK, Num(a) * Math.PI / 180)
+                Return New PromptDoubleResult(PromptStatus.OK, Num(a) * factor)
             Catch ex As System.Exception
                 Return New PromptDoubleResult(PromptStatus.Error, 0)
             End Try
+        End Function
+        ''' <summary>The angle is typed in degrees, counter-clockwise from the X axis, and returned in radians.</summary>
+        Public Function GetAngle(options As PromptAngleOptions) As PromptDoubleResult
+            Return ReadDouble(options.Message, options.AllowNone, 0, Math.PI / 180)
         End Function
         Public Function GetDouble(message As String) As PromptDoubleResult
             Return GetDouble(New PromptDoubleOptions(message))
         End Function
         Public Function GetDouble(options As PromptDoubleOptions) As PromptDoubleResult
-            Dim a = ReadAnswer(options.Message)
-            If a Is Nothing Then Return New PromptDoubleResult(NoAnswer(options.AllowNone, a), options.DefaultValue)
-            Try
-                Return New PromptDoubleResult(PromptStatus.OK, Num(a))
-            Catch ex As System.Exception
-                Return New PromptDoubleResult(PromptStatus.Error, 0)
-            End Try
+            Return ReadDouble(options.Message, options.AllowNone, options.DefaultValue, 1)
         End Function
 
         Private Function FindHandle(text As String) As ObjectId
