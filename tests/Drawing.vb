@@ -1,5 +1,6 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.Civil.ApplicationServices
+Imports System.Reflection
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -60,10 +61,15 @@ Public MustInherit Class DrawingTest
         Return id.Handle.ToString()
     End Function
 
-    ''' <summary>Shows the form as the commands do; act runs once it is on screen, then the form is closed if still open.</summary>
-    Protected Shared Sub ShowAndDo(form As Form, act As Action(Of Form))
-        Dim err As Exception = Nothing
+    ''' <summary>
+    ''' Shows the form as the commands do; act runs once it is on screen (once only: Mono raises Shown again when
+    ''' a form that hid itself to let the user pick shows again), then the form is closed if still open.
+    ''' </summary>
+    Protected Shared Sub ShowAndDo(Of T As Form)(form As T, act As Action(Of T))
+        Dim err As Exception = Nothing, ran = False
         AddHandler form.Shown, Sub()
+                                   If ran Then Return
+                                   ran = True
                                    Try
                                        act(form)
                                    Catch ex As Exception
@@ -74,6 +80,52 @@ Public MustInherit Class DrawingTest
         Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(IntPtr.Zero, form, False)
         If err IsNot Nothing Then Throw New Exception("The form's action failed", err)
     End Sub
+
+    ''' <summary>Texts and titles of the message boxes answered so far in this test.</summary>
+    Protected ReadOnly Messages As New List(Of String), MessageTitles As New List(Of String)
+    ''' <summary>Names for the file dialogs to come, in turn (a dialog past them is cancelled).</summary>
+    Protected ReadOnly FileNames As New Queue(Of String)
+
+    ''' <summary>
+    ''' Runs act while the dialogs the code opens itself are answered: message boxes in turn with the given
+    ''' DialogResults (OK past them), file dialogs with the given file names (then those queued in FileNames).
+    ''' Returns the texts of the message boxes met.
+    ''' </summary>
+    Protected Function WithDialogs(act As Action, ParamArray answers As Object()) As List(Of String)
+        Const bf = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim first = Messages.Count, results = answers.OfType(Of DialogResult)().ToList(), answered As New HashSet(Of Form)
+        For Each name In answers.OfType(Of String)()
+            FileNames.Enqueue(name)
+        Next
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).ToList()
+                                   Dim text = f.GetType().GetField("msgbox_text", bf)
+                                   Dim fd = TryCast(f.GetType().GetField("owner", bf)?.GetValue(f), FileDialog)
+                                   If text IsNot Nothing AndAlso answered.Add(f) Then
+                                       Messages.Add(CStr(text.GetValue(f))) : MessageTitles.Add(f.Text)
+                                       f.DialogResult = If(Messages.Count - first <= results.Count, results(Messages.Count - first - 1), DialogResult.OK)
+                                   ElseIf fd IsNot Nothing AndAlso FileNames.Count = 0 Then
+                                       f.Close()
+                                   ElseIf fd IsNot Nothing Then
+                                       DirectCast(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = FileNames.Dequeue()
+                                       DirectCast(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            act()
+        Finally
+            t.Stop() : t.Dispose()
+        End Try
+        Return Messages.Skip(first).ToList()
+    End Function
+
+    ''' <summary>ShowAndDo with the dialogs the form opens answered (see WithDialogs); returns the message boxes' texts.</summary>
+    Protected Function ShowAndAnswer(Of T As Form)(form As T, act As Action(Of T)) As List(Of String)
+        Return WithDialogs(Sub() ShowAndDo(form, act))
+    End Function
 
     Protected Function TempFile(name As String, ParamArray lines As String()) As String
         Dim dir = Path.Combine(Path.GetTempPath(), "c3dil-tests")

@@ -106,7 +106,7 @@ Public Class Issue3Tests
         Dim messages As List(Of String) = Nothing
         ShowAndDo(New frmSurfaceFromDISREG, Sub(f)
                                                 DirectCast(f, frmSurfaceFromDISREG).txtModel.Text = "Clipped"
-                                                messages = WithDialogsAnswered(Sub() PressOK(f, regFile, disFile, bouFile))
+                                                messages = WithDialogs(Sub() PressOK(f, regFile, disFile, bouFile))
                                             End Sub)
         Dim boundaryFile = Path.Combine(Path.GetDirectoryName(disFile), "Boundary_clip3.dis")
         Assert.Equal({"Boundary file created: " & boundaryFile}, messages)
@@ -121,7 +121,7 @@ Public Class Issue3Tests
     <Fact>
     Public Sub SurfFromDisReg_NoFileRefused_EmptyNameIsSurface1_TakenNameReplaced()
         Dim messages As List(Of String) = Nothing
-        ShowAndDo(New frmSurfaceFromDISREG, Sub(f) messages = WithDialogsAnswered(Sub() Assert.False(PressOK(f, "", ""))))
+        ShowAndDo(New frmSurfaceFromDISREG, Sub(f) messages = WithDialogs(Sub() Assert.False(PressOK(f, "", ""))))
         Assert.Equal({"Cant create surface"}, messages)
         Assert.Equal(0, Civil.GetSurfaceIds().Count)
         Dim low = TempFile("low3.reg", Reg(0, 1, 0, 0, 1), Reg(0, 2, 10, 0, 1), Reg(0, 3, 0, 10, 1))

@@ -7,27 +7,6 @@ Public Class Issue4Tests
 
     Private ReadOnly Folder As String = Path.GetDirectoryName(TempFile("i4.tmp"))
 
-    ''' <summary>Runs act while each message box that comes up is answered in turn (OK past the list); returns their texts.</summary>
-    Private Shared Function WithMessages(act As Action, ParamArray answers As DialogResult()) As List(Of String)
-        Dim seen As New List(Of String), known = Application.OpenForms.Cast(Of Form)().ToList()
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each box In Application.OpenForms.Cast(Of Form)().Except(known).ToList()
-                                   Dim f = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                   seen.Add(If(f Is Nothing, box.Text, CStr(f.GetValue(box))))
-                                   known.Add(box)
-                                   box.DialogResult = If(seen.Count <= answers.Length, answers(seen.Count - 1), DialogResult.OK)
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            act()
-        Finally
-            t.Stop()
-        End Try
-        Return seen
-    End Function
-
     ''' <summary>Fixed columns of a REG/DIS line: X, Y, Z and what follows.</summary>
     Private Shared Function Cols(line As String) As Tuple(Of Point3d, String)
         Dim n = Function(i As Integer) Double.Parse(line.Substring(i, 10), Globalization.CultureInfo.InvariantCulture)
@@ -68,7 +47,7 @@ Public Class Issue4Tests
         Dim said As List(Of String) = Nothing
         ShowAndDo(f3, Sub(f)
                           f3.txtDIS.Text = dis : f3.txtREG.Text = reg
-                          said = WithMessages(Sub() f3.cmdOK.PerformClick(), DialogResult.Yes, DialogResult.Yes)
+                          said = WithDialogs(Sub() f3.cmdOK.PerformClick(), DialogResult.Yes, DialogResult.Yes)
                       End Sub)
         Return String.Join("|", said)
     End Function
@@ -149,7 +128,7 @@ Public Class Issue4Tests
                          Assert.Equal("EG", f.comboSurf.Text)
                          Assert.False(f.chkBRK.Checked)
                          f.txtFolder.Text = Folder
-                         said = WithMessages(Sub() f.cmdOK.PerformClick())
+                         said = WithDialogs(Sub() f.cmdOK.PerformClick())
                      End Sub)
         Assert.Equal("Drawing1_EG.dis", f.txtDIS.Text)
         Assert.Contains("8 Edges", said.Single())
@@ -183,7 +162,7 @@ Public Class Issue4Tests
         ShowAndDo(f, Sub(x)
                          Assert.True(f.chkBRK.Checked) : Assert.False(f.chkDIS.Checked)
                          f.txtFolder.Text = Folder : f.chkREG.Checked = False
-                         WithMessages(Sub() f.cmdOK.PerformClick())
+                         WithDialogs(Sub() f.cmdOK.PerformClick())
                      End Sub)
         Dim d = File.ReadAllLines(Path.Combine(Folder, "Drawing1_FG.dis")).Select(AddressOf Cols).ToList()
         Assert.Equal({"1", "1", "2", "2", "2"}, d.Select(Function(c) c.Item2))
@@ -225,10 +204,10 @@ Public Class Issue4Tests
                          Assert.Equal("Drawing1___All Points.reg", f.txtREG.Text)
                          f.ListView1.Items(0).Checked = False
                          Assert.Equal("", f.txtREG.Text)
-                         Assert.Contains("not selected", WithMessages(Sub() f.cmdOK.PerformClick()).Single())
+                         Assert.Contains("not selected", WithDialogs(Sub() f.cmdOK.PerformClick()).Single())
                          f.ListView1.Items(0).Checked = True : f.ListView1.Items(1).Checked = True
                          f.txtFolder.Text = Folder
-                         said = WithMessages(Sub() f.cmdOK.PerformClick())
+                         said = WithDialogs(Sub() f.cmdOK.PerformClick())
                      End Sub)
         Assert.Equal("Drawing1___All Points_TOPS.reg", f.txtREG.Text)
         Assert.StartsWith("3 points", said.Single())

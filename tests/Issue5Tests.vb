@@ -90,11 +90,11 @@ Public Class Issue5Tests
         ShowAndDo(New frmSurfaceBou, Sub(f)
                                          Dim frm = DirectCast(f, frmSurfaceBou)
                                          frm.comboGround.Text = ""
-                                         messages.AddRange(WithDialogsAnswered(Sub() Assert.False(Closes(f, frm.Command1))))
+                                         messages.AddRange(WithDialogs(Sub() Assert.False(Closes(f, frm.Command1))))
                                          frm.comboGround.Text = "EG" : frm.optLayer.Checked = True : frm.ComboBouLayer.SelectedIndex = -1
-                                         messages.AddRange(WithDialogsAnswered(Sub() Assert.False(Closes(f, frm.Command1))))
+                                         messages.AddRange(WithDialogs(Sub() Assert.False(Closes(f, frm.Command1))))
                                          frm.ComboBouLayer.Text = "EMPTY"
-                                         messages.AddRange(WithDialogsAnswered(Sub() frm.Command1.PerformClick()))
+                                         messages.AddRange(WithDialogs(Sub() frm.Command1.PerformClick()))
                                      End Sub)
         Assert.Equal({"Source Surface Name not specified !", "Boundary Objects Layer Name not specified !", "Not found any object(s) on Boundary layer"}, messages)
         Answer("")
@@ -150,7 +150,7 @@ Public Class Issue5Tests
         Dim messages As List(Of String) = Nothing
         run(Sub(frm)
                 frm.comboDesign.Text = ""
-                messages = WithDialogsAnswered(Sub() Assert.False(Closes(frm, frm.Command1)))
+                messages = WithDialogs(Sub() Assert.False(Closes(frm, frm.Command1)))
             End Sub)
         Assert.Equal({"Design Surface Name not specified !"}, messages)
         Assert.Empty(ModelSpace(Of BlockReference)())
@@ -190,7 +190,7 @@ Public Class Issue5Tests
                                                        Dim frm = DirectCast(f, frmPointAndSurfaceElevation)
                                                        Assert.Equal(3, frm.DataGridView1.Rows.Count)
                                                        Assert.Equal(-0.8, CDbl(frm.DataGridView1.Rows(1).Cells("Difference").Value), 9)
-                                                       WithDialogsAnswered(Sub() frm.cmdOK.PerformClick(), csv)
+                                                       WithDialogs(Sub() frm.cmdOK.PerformClick(), csv)
                                                    End Sub)
         Dim d = Function(v As Double, fmt As String) v.ToString(fmt)
         Assert.Equal({"Number,X,Y,Point Elev.,Surface Elev.,Difference,",

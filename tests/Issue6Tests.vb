@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Autodesk.Civil.DatabaseServices
 Imports Inv = System.Globalization.CultureInfo
 
@@ -6,8 +5,6 @@ Imports Inv = System.Globalization.CultureInfo
 Public Class Issue6Tests
     Inherits DrawingTest
 
-    Private ReadOnly Messages As New List(Of String)
-    Private ReadOnly FileNames As New Queue(Of String)
     ''' <summary>120° into the half circle, where the alignment runs at 120° from the X axis.</summary>
     Private Shared ReadOnly SArc As Double = 100 + 50 * 2 * Math.PI / 3
 
@@ -40,37 +37,11 @@ Public Class Issue6Tests
         Return v.ToString(fmt)
     End Function
 
-    ''' <summary>Shows the form as the command does; message boxes are noted and closed, file dialogs get the next queued name.</summary>
-    Private Sub Drive(Of T As Form)(form As T, act As Action(Of T))
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, AddressOf AnswerDialogs
-        tm.Start()
-        Try
-            ShowAndDo(form, Sub(x) act(DirectCast(x, T)))
-        Finally
-            tm.Stop() : tm.Dispose()
-        End Try
-    End Sub
-    Private Sub AnswerDialogs(sender As Object, e As EventArgs)
-        Const bf = BindingFlags.NonPublic Or BindingFlags.Instance
-        For Each w As Form In Application.OpenForms
-            If Not w.Visible Then Continue For
-            Dim text = w.GetType().GetField("msgbox_text", bf)
-            If text IsNot Nothing Then Messages.Add(CStr(text.GetValue(w))) : w.Close() : Return
-            Dim fd = TryCast(w.GetType().GetField("owner", bf)?.GetValue(w), FileDialog)
-            If fd IsNot Nothing Then
-                DirectCast(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd), ComboBox).Text = FileNames.Dequeue()
-                DirectCast(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd), Button).PerformClick()
-                Return
-            End If
-        Next
-    End Sub
-
     <Fact>
     Public Sub PointsByAOE_MakesPointsAtStationOffsetOnLineAndArc()
         MakeAlignment("CL")
         Dim csv = TempFile("aoe.csv", "10,5,100,-5,99", SArc.ToString(Inv.InvariantCulture) & ",-10,101,10,102")
-        Drive(New frmPointsByAlignmentStaOffset, Sub(w)
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
                                                      w.cmdOK.PerformClick()
                                                      Assert.Equal({"Select Distance,Offset,Elevation File first"}, Messages)
                                                      FileNames.Enqueue(csv)
@@ -102,7 +73,7 @@ Public Class Issue6Tests
         Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.txt")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
         Dim rows As New List(Of String)
-        Drive(New frmPoints_LS_Offs, Sub(w)
+        ShowAndAnswer(New frmPoints_LS_Offs, Sub(w)
                                          w.Button1.PerformClick()
                                          For Each it As ListViewItem In w.ListView1.Items
                                              rows.Add(String.Join("|", it.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text)))
@@ -124,7 +95,7 @@ Public Class Issue6Tests
         AddGroupOfAll("ALL")
         Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.reg")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
-        Drive(New frmPoints_LS_Offs, Sub(w)
+        ShowAndAnswer(New frmPoints_LS_Offs, Sub(w)
                                          Assert.False(w.cmdExport.Enabled)
                                          w.txtPrecision.Text = "0.000"
                                          w.chkRegFormat.Checked = True
@@ -142,7 +113,7 @@ Public Class Issue6Tests
         Dim p2 = AddPoint(New Point2d(25, 5.1), 0)
         Dim p3 = AddPoint(New Point2d(60, 60), 0)                            ' no curve near
         AddGroupOfAll("ALL")
-        Drive(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
+        ShowAndAnswer(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
         Assert.Equal(Math.PI / 4, p1.MarkerRotation, 9) : Assert.Equal(Math.PI / 4, p1.LabelRotation, 9)
         ' 135° would read upside down, so it is turned to -45°.
         Assert.Equal(-Math.PI / 4, p2.MarkerRotation, 9)
@@ -157,7 +128,7 @@ Public Class Issue6Tests
         Dim at120 = AddPoint(At(SArc, -6), 0)
         Dim before = AddPoint(New Point2d(-20, 0), 0)
         AddGroupOfAll("ALL")
-        Drive(New frmRotatePointsbyAlignment, Sub(w) w.cmdOK.PerformClick())
+        ShowAndAnswer(New frmRotatePointsbyAlignment, Sub(w) w.cmdOK.PerformClick())
         SameAngle(0, onLine.MarkerRotation)
         SameAngle(Math.PI / 4, at45.LabelRotation)
         ' 120° would read upside down, so it is turned to -60°.
@@ -175,7 +146,7 @@ Public Class Issue6Tests
         Dim other As New Polyline With {.Layer = "OTHER"}
         other.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0) : other.AddVertexAt(1, New Point2d(1, 0), 0, 0, 0)
         AddEntity(pl1) : AddEntity(pl2) : AddEntity(other)
-        Drive(New frmConvertAxis, Sub(w)
+        ShowAndAnswer(New frmConvertAxis, Sub(w)
                                       w.ComboSourseLayer.Text = "AXES"
                                       w.Command1.PerformClick()
                                   End Sub)
@@ -196,7 +167,7 @@ Public Class Issue6Tests
         pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0) : pl.AddVertexAt(1, New Point2d(5, 0), 0, 0, 0)
         AddEntity(pl)
         Dim stillOpen = False
-        Drive(New frmConvertAxis, Sub(w)
+        ShowAndAnswer(New frmConvertAxis, Sub(w)
                                       Assert.False(w.Command3.Enabled)
                                       w.ComboSourseLayer.Text = "0"
                                       w.optman.Checked = True
@@ -213,11 +184,11 @@ Public Class Issue6Tests
     <Fact>
     Public Sub MissingPointGroupOrAlignment_IsReportedAndNothingChanges()
         Dim p = AddPoint(New Point2d(1, 1), 0)
-        Drive(New frmPoints_LS_Offs, Sub(w) w.Button1.PerformClick())
-        Drive(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
+        ShowAndAnswer(New frmPoints_LS_Offs, Sub(w) w.Button1.PerformClick())
+        ShowAndAnswer(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
         AddGroupOfAll("ALL")
-        Drive(New frmPoints_LS_Offs, Sub(w) w.Button1.PerformClick())
-        Drive(New frmPointsByAlignmentStaOffset, Sub(w) w.cmdOK.PerformClick())
+        ShowAndAnswer(New frmPoints_LS_Offs, Sub(w) w.Button1.PerformClick())
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w) w.cmdOK.PerformClick())
         Assert.Equal({"Select Point Group first", "Select POint Group first", "Select Alignment first", "Select Alignment first"}, Messages)
         Assert.Equal(0.0, p.MarkerRotation)
         Assert.Single(ModelSpace(Of CogoPoint)())

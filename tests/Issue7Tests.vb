@@ -28,39 +28,6 @@ Public Class Issue7Tests
         Return al.GetProfileIds().Cast(Of ObjectId)().Select(Function(i) DirectCast(i.GetObject(OpenMode.ForRead), Profile)).ToList()
     End Function
 
-    ''' <summary>
-    ''' Like ShowAndDo, but act runs only on the first Shown (Mono raises it again when a form that
-    ''' hid itself to let the user pick shows again); message boxes are closed and their text kept.
-    ''' </summary>
-    Private Shared Function ShowAndCollectMessages(form As Form, act As Action(Of Form)) As List(Of String)
-        Dim texts As New List(Of String), ran = False, err As Exception = Nothing
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-                                   If f IsNot form AndAlso f.GetType().Name.Contains("MessageBox") Then
-                                       Dim fld = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       texts.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        AddHandler form.Shown, Sub()
-                                   If ran Then Return
-                                   ran = True
-                                   Try
-                                       act(form)
-                                   Catch ex As Exception
-                                       err = ex
-                                   End Try
-                                   If form.Visible Then form.Close()
-                               End Sub
-        t.Start()
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(IntPtr.Zero, form, False)
-        t.Stop()
-        If err IsNot Nothing Then Throw New Exception("The form's action failed", err)
-        Return texts
-    End Function
-
     Private Function Texts(layer As String) As List(Of DBText)
         Return ModelSpace(Of DBText)().Where(Function(x) x.Layer = layer).ToList()
     End Function
@@ -102,8 +69,8 @@ Public Class Issue7Tests
     End Function
 
     ''' <summary>CLElev with the first profile of the given alignments ticked, default text options.</summary>
-    Private Shared Function RunCLElev(check As Integer(), erase_ As Boolean) As List(Of String)
-        Return ShowAndCollectMessages(New frmCLElsv(), Sub(f)
+    Private Function RunCLElev(check As Integer(), erase_ As Boolean) As List(Of String)
+        Return ShowAndAnswer(New frmCLElsv(), Sub(f)
                                                            Dim frm = DirectCast(f, frmCLElsv)
                                                            For Each i In check
                                                                frm.AxisTree.Nodes(i).Nodes(0).Checked = True
@@ -193,7 +160,7 @@ Public Class Issue7Tests
     <Fact>
     Public Sub FastProfiles_NothingCheckedOrNoSurface_SaysSoAndMakesNothing()
         Road("A1", 0, 0, 100, 0)
-        Dim msgs = ShowAndCollectMessages(New frmFastProfiles(), Sub(f)
+        Dim msgs = ShowAndAnswer(New frmFastProfiles(), Sub(f)
                                                                      Dim frm = DirectCast(f, frmFastProfiles)
                                                                      frm.cmdOk.PerformClick()
                                                                      frm.Button2.PerformClick()
@@ -225,7 +192,7 @@ Public Class Issue7Tests
         Dim pl2 = Poly3d(90, 1, 20, 30, 1, 17, 10, -1, 15, 130, 0, 99)
         Dim flat = AddEntity(New Polyline2d(Poly2dType.SimplePoly, New Point3dCollection From {New Point3d(0, 0, 0), New Point3d(50, 0, 0)}, 0, False, 0, 0, Nothing))
         Answer(Handle(pl1) & " " & Handle(pl2) & " " & Handle(flat))
-        ShowAndCollectMessages(New frmPLine2Plof(), Sub(f)
+        ShowAndAnswer(New frmPLine2Plof(), Sub(f)
                                            Dim frm = DirectCast(f, frmPLine2Plof)
                                            frm.comboAxis.SelectedItem = "A1"
                                            frm.cmdSelect.PerformClick()
@@ -242,7 +209,7 @@ Public Class Issue7Tests
     <Fact>
     Public Sub PLine2Plof_NoSelection_SaysSoAndMakesNoProfile()
         Dim a1 = Road("A1", 0, 0, 100, 0)
-        Dim msgs = ShowAndCollectMessages(New frmPLine2Plof(), Sub(f)
+        Dim msgs = ShowAndAnswer(New frmPLine2Plof(), Sub(f)
                                                                    Dim frm = DirectCast(f, frmPLine2Plof)
                                                                    frm.cmdOK.PerformClick()
                                                                End Sub)

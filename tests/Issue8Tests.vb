@@ -38,21 +38,6 @@ Public Class Issue8Tests
         Return DirectCast(id.GetObject(OpenMode.ForRead), SectionView)
     End Function
 
-    ''' <summary>Closes the message boxes the form raises, keeping their titles.</summary>
-    Private Shared Function CloseMessageBoxes(owner As Form, seen As List(Of String)) As Timer
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-                                   If f IsNot owner AndAlso f.Visible Then
-                                       seen.Add(f.Text)
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Return t
-    End Function
-
     ' ---- SYVIREX_Objects2Sections ----
 
     Private Sub Crossings()
@@ -126,18 +111,15 @@ Public Class Issue8Tests
     Public Sub Objects2Sections_NoLayerOrNoViewDrawsNothing()
         Site() : Crossings()
         Dim v1 = View(30, 0)
-        Dim seen As New List(Of String)
         Dim frm As New frmObj2Sections
-        Dim t = CloseMessageBoxes(frm, seen)
-        ShowAndDo(frm, Sub(f)
-                           frm.TabControl1.SelectedTab = frm.TabPage_Section
-                           frm.cmdUnsel.PerformClick()
-                           frm.cdmOK.PerformClick()
-                           Assert.True(frm.Visible)
-                       End Sub)
-        t.Stop()
+        ShowAndAnswer(frm, Sub(f)
+                               frm.TabControl1.SelectedTab = frm.TabPage_Section
+                               frm.cmdUnsel.PerformClick()
+                               frm.cdmOK.PerformClick()
+                               Assert.True(frm.Visible)
+                           End Sub)
         ' The message box ("Select layer(s) before") carries the form's title, and the form stays open.
-        Assert.Equal({frm.Text}, seen)
+        Assert.Equal({frm.Text}, MessageTitles)
         RunObj2Sections({"PIPE"}, "0", "")
         Assert.Empty(ModelSpace(Of BlockReference)())
     End Sub

@@ -155,24 +155,11 @@ Public Class Issue9Tests
         For Each form As Form In {New frmVolumeSurface_TIN_GRID_Report(), New frmVolumeSurface_GRID_Report(), New frmVolumeSurface_TRIANGLE_Report()}
             ShowAndDo(form, Sub(f)
                                 Dim ok As Button = If(TypeOf f Is frmVolumeSurface_GRID_Report, CType(f, Object).Command1, CType(f, Object).cmdOK)
-                                DismissMessageBoxes(f)
-                                ok.PerformClick()
+                                WithDialogs(Sub() ok.PerformClick())
                                 Assert.True(f.Visible)
                             End Sub)
         Next
         Assert.Empty(ModelSpace(Of BlockReference)())
         Assert.Empty(ModelSpace(Of DBText)())
-    End Sub
-
-    ''' <summary>Closes any message box that opens over the form, as the user would by pressing OK.</summary>
-    Private Shared Sub DismissMessageBoxes(owner As Form)
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot owner).ToList()
-                                       box.Close()
-                                       timer.Stop()
-                                   Next
-                               End Sub
-        timer.Start()
     End Sub
 End Class
