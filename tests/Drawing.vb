@@ -1,5 +1,6 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.Civil.ApplicationServices
+Imports Civ = Autodesk.Civil.DatabaseServices
 Imports System.Reflection
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -61,23 +62,50 @@ Public MustInherit Class DrawingTest
         Return id.Handle.ToString()
     End Function
 
-    ''' <summary>
-    ''' Shows the form as the commands do; act runs once it is on screen (once only: Mono raises Shown again when
-    ''' a form that hid itself to let the user pick shows again), then the form is closed if still open.
-    ''' </summary>
+    ''' <summary>An alignment along a polyline through the given x, y pairs.</summary>
+    Protected Function Road(name As String, ParamArray xy As Double()) As ObjectId
+        Dim pl As New Polyline()
+        For i = 0 To xy.Length - 1 Step 2
+            pl.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
+        Next
+        Return Civ.Alignment.Create(Civil, New Civ.PolylineOptions With {.PlineId = AddEntity(pl)}, name, ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
+    End Function
+
+    ''' <summary>A profile of the alignment with PVIs at the given station, elevation pairs.</summary>
+    Protected Shared Function Prof(alignmentId As ObjectId, name As String, ParamArray se As Double()) As Civ.Profile
+        Dim p = DirectCast(Civ.Profile.CreateByLayout(name, alignmentId, ObjectId.Null, ObjectId.Null, ObjectId.Null).GetObject(OpenMode.ForWrite), Civ.Profile)
+        For i = 0 To se.Length - 1 Step 2
+            p.PVIs.AddPVI(se(i), se(i + 1))
+        Next
+        Return p
+    End Function
+
+    ''' <summary>Shows the form as the commands do; act runs once it is on screen, then the form is closed if still open.</summary>
     Protected Shared Sub ShowAndDo(Of T As Form)(form As T, act As Action(Of T))
-        Dim err As Exception = Nothing, ran = False
-        AddHandler form.Shown, Sub()
-                                   If ran Then Return
-                                   ran = True
-                                   Try
-                                       act(form)
-                                   Catch ex As Exception
-                                       err = ex
-                                   End Try
-                                   If form.Visible Then form.Close()
-                               End Sub
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(IntPtr.Zero, form, False)
+        WhenShown(Sub() Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(IntPtr.Zero, form, False), act, form)
+    End Sub
+
+    ''' <summary>
+    ''' Runs start (which shows a form of type T, e.g. a command); act runs once that form is on screen (once only,
+    ''' though Mono raises Shown again when a form that hid itself to let the user pick shows again), then it is closed if still open.
+    ''' </summary>
+    Protected Shared Sub WhenShown(Of T As Form)(start As Action, act As Action(Of T), Optional only As T = Nothing)
+        Dim err As Exception = Nothing
+        Dim tm As New Timer With {.Interval = 10}
+        AddHandler tm.Tick, Sub()
+                                Dim f = System.Windows.Forms.Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (only Is Nothing OrElse x Is only))
+                                If f Is Nothing Then Return
+                                tm.Stop()
+                                Try
+                                    act(f)
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                                If f.Visible Then f.Close()
+                            End Sub
+        tm.Start()
+        start()
+        tm.Dispose()
         If err IsNot Nothing Then Throw New Exception("The form's action failed", err)
     End Sub
 

@@ -10,12 +10,8 @@ Public Class Issue11Tests
     ''' stations 10 and 30 of each corridor named.
     ''' </summary>
     Private Sub MakeCorridors(ParamArray names As String())
-        Dim pl As New Polyline()
-        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
-        pl.AddVertexAt(1, New Point2d(100, 0), 0, 0, 0)
-        Dim alId = Alignment.Create(Civil, New PolylineOptions With {.PlineId = AddEntity(pl)}, "CL", ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-        Dim prof = DirectCast(Profile.CreateByLayout("FG", alId, ObjectId.Null, ObjectId.Null, ObjectId.Null).GetObject(OpenMode.ForWrite), Profile)
-        prof.PVIs.AddPVI(0, 100) : prof.PVIs.AddPVI(100, 110)
+        Dim alId = Road("CL", 0, 0, 100, 0)
+        Dim prof = Me.Prof(alId, "FG", 0, 100, 100, 110)
 
         Dim asmId = Civil.AssemblyCollection.Add("Road", New Point3d(500, 500, 0))
         Dim asm = DirectCast(asmId.GetObject(OpenMode.ForWrite), Assembly)
@@ -49,31 +45,10 @@ Public Class Issue11Tests
         Return items.Select(Function(s) s.Replace("|", (0.0).ToString("0.0").Substring(1, 1))).OrderBy(Function(s) s).ToList()
     End Function
 
-    ''' <summary>Runs the command's start and drives the dialog it shows once it is on screen.</summary>
-    Private Shared Sub RunCommand(act As Action(Of frmCorridorElevations))
-        Dim err As Exception = Nothing
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               Dim f = Application.OpenForms.OfType(Of frmCorridorElevations)().FirstOrDefault()
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               Try
-                                   act(f)
-                               Catch ex As Exception
-                                   err = ex
-                               End Try
-                               If f.Visible Then f.Close()
-                           End Sub
-        t.Start()
-        Civil3DIL.CorridorElevation.CMD.ExecuteCMD()
-        t.Dispose()
-        If err IsNot Nothing Then Throw New Exception("The form's action failed", err)
-    End Sub
-
     <Fact>
     Public Sub RoadElevations_LabelsTopPointsAtEachStation()
         MakeCorridors("Road A")
-        RunCommand(Sub(f)
+        WhenShown(AddressOf Civil3DIL.CorridorElevation.CMD.ExecuteCMD, Sub(f As frmCorridorElevations)
                        Assert.Equal({"Road A"}, f.lstCorridor.Items.Cast(Of String)())
                        Assert.Equal("Top", f.Inc_comboLinkCodes.Text)
                        Assert.Equal("Datum", f.Exc_comboLinkCodes.Text)

@@ -7,25 +7,9 @@ Public Class Issue12Tests
     Private ReadOnly a1, a2 As ObjectId
 
     Public Sub New()
-        a1 = Road("A1", 100)
-        a2 = Road("A2", 60)
+        a1 = Road("A1", 0, 0, 100, 0)
+        a2 = Road("A2", 0, 0, 60, 0)
     End Sub
-
-    ''' <summary>An alignment running east from the origin.</summary>
-    Private Function Road(name As String, length As Double) As ObjectId
-        Dim pl As New Polyline()
-        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
-        pl.AddVertexAt(1, New Point2d(length, 0), 0, 0, 0)
-        Return Alignment.Create(Civil, New PolylineOptions With {.PlineId = AddEntity(pl)}, name, ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-    End Function
-
-    Private Shared Function Prof(alignmentId As ObjectId, name As String, ParamArray se As Double()) As String
-        Dim id = Profile.CreateByLayout(name, alignmentId, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-        For i = 0 To se.Length - 1 Step 2
-            DirectCast(id.GetObject(OpenMode.ForWrite), Profile).PVIs.AddPVI(se(i), se(i + 1))
-        Next
-        Return Handle(id)
-    End Function
 
     Private Function View(alignmentId As ObjectId) As String
         Return Handle(ProfileView.Create(alignmentId, New Point3d(0, 500, 0)))
@@ -34,8 +18,8 @@ Public Class Issue12Tests
     <Fact>
     Public Sub SupportWall_WritesAreaBetweenTopAndFootOverTheStationsBothCover()
         ' Top 21 -> 25 -> 21 over stations 10..90, foot 10 then rising to 16: 520 + 145 + 285.
-        Dim top = Prof(a1, "TOP", 0, 20, 50, 25, 100, 20)
-        Dim foot = Prof(a1, "FOOT", 10, 10, 60, 10, 90, 16)
+        Dim top = Handle(Prof(a1, "TOP", 0, 20, 50, 25, 100, 20).ObjectId)
+        Dim foot = Handle(Prof(a1, "FOOT", 10, 10, 60, 10, 90, 16).ObjectId)
         Answer(View(a1), top, foot)
         Civil3DIL.Calculation.SupportWallCMD.ExecuteSupportWallCMD()
         Assert.Contains("Area between TOP and FOOT from station 10.00 to 90.00: " & (950.0).ToString("0.00"), Output.ToString())
@@ -44,9 +28,9 @@ Public Class Issue12Tests
     <Fact>
     Public Sub SupportWall_CrossingProfilesCountBothTriangles_WrongPicksOrCancelEndIt()
         Dim view1 = View(a1)
-        Dim flat = Prof(a1, "FLAT", 0, 10, 100, 10)
-        Dim rising = Prof(a1, "RISE", 0, 5, 100, 15)
-        Dim other = Prof(a2, "OTHER", 0, 0, 60, 3)
+        Dim flat = Handle(Prof(a1, "FLAT", 0, 10, 100, 10).ObjectId)
+        Dim rising = Handle(Prof(a1, "RISE", 0, 5, 100, 15).ObjectId)
+        Dim other = Handle(Prof(a2, "OTHER", 0, 0, 60, 3).ObjectId)
         Answer(view1, flat, rising)
         Civil3DIL.Calculation.SupportWallCMD.ExecuteSupportWallCMD()
         Assert.Contains("from station 0.00 to 100.00: " & (250.0).ToString("0.00"), Output.ToString())
@@ -62,7 +46,7 @@ Public Class Issue12Tests
 
     <Fact>
     Public Sub RailSlop_WritesEachTangentsStationsAndGrade_AnewEachRun()
-        Dim p = Prof(a1, "RAIL", 0, 100, 50, 101, 150, 98, 200, 98)
+        Dim p = Handle(Prof(a1, "RAIL", 0, 100, 50, 101, 150, 98, 200, 98).ObjectId)
         Answer(p, p)
         Civil3DIL.RailSlop.CMD.ExecuteRailSlopUpdateCMD()
         Dim text = Output.ToString()

@@ -4,25 +4,6 @@ Imports Autodesk.Civil.DatabaseServices
 Public Class Issue7Tests
     Inherits DrawingTest
 
-    ''' <summary>An alignment along a polyline through the given x, y pairs.</summary>
-    Private Function Road(name As String, ParamArray xy As Double()) As ObjectId
-        Dim pl As New Polyline()
-        For i = 0 To xy.Length - 1 Step 2
-            pl.AddVertexAt(i \ 2, New Point2d(xy(i), xy(i + 1)), 0, 0, 0)
-        Next
-        Dim plId = AddEntity(pl)
-        Return Alignment.Create(Civil, New PolylineOptions With {.PlineId = plId}, name, ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-    End Function
-
-    ''' <summary>A profile of the alignment with PVIs at the given station, elevation pairs.</summary>
-    Private Shared Function Prof(alignmentId As ObjectId, name As String, ParamArray se As Double()) As Profile
-        Dim p = DirectCast(Profile.CreateByLayout(name, alignmentId, ObjectId.Null, ObjectId.Null, ObjectId.Null).GetObject(OpenMode.ForWrite), Profile)
-        For i = 0 To se.Length - 1 Step 2
-            p.PVIs.AddPVI(se(i), se(i + 1))
-        Next
-        Return p
-    End Function
-
     Private Shared Function Profiles(alignmentId As ObjectId) As List(Of Profile)
         Dim al = DirectCast(alignmentId.GetObject(OpenMode.ForRead), Alignment)
         Return al.GetProfileIds().Cast(Of ObjectId)().Select(Function(i) DirectCast(i.GetObject(OpenMode.ForRead), Profile)).ToList()

@@ -20,9 +20,7 @@ Public Class Issue8Tests
         s.AddVertices(pts)
         Dim pl = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)))
         alId = Alignment.Create(Civil, New PolylineOptions With {.PlineId = pl}, "A1", ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-        profId = Profile.CreateByLayout("FG", alId, ObjectId.Null, ObjectId.Null, ObjectId.Null)
-        Dim p = DirectCast(profId.GetObject(OpenMode.ForWrite), Profile)
-        p.PVIs.AddPVI(0, 100) : p.PVIs.AddPVI(100, 110)
+        profId = Prof(alId, "FG", 0, 100, 100, 110).ObjectId
         groupId = SampleLineGroup.Create("SLG", alId)
         Dim g = DirectCast(groupId.GetObject(OpenMode.ForWrite), SampleLineGroup)
         g.GetSectionSources().First(Function(src) src.SourceId = surfId).IsSampled = True
