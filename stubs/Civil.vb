@@ -158,6 +158,10 @@ Namespace Autodesk.Civil.DatabaseServices
         Public Function Contains(id As ObjectId) As Boolean
             Return Ids.Contains(id)
         End Function
+        ''' <summary>The first id whose object's name (any case) is name, or ObjectId.Null.</summary>
+        Friend Function Named(name As String, getName As Func(Of DBObject, String)) As ObjectId
+            Return Ids.FirstOrDefault(Function(id) String.Equals(getName(id.GetObject(OpenMode.ForRead)), name, StringComparison.OrdinalIgnoreCase))
+        End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Ids.GetEnumerator()
         End Function
@@ -265,10 +269,9 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
         End Sub
         Default Public Overloads ReadOnly Property Item(name As String) As ObjectId
             Get
-                For Each id In Ids
-                    If String.Equals(DirectCast(id.GetObject(OpenMode.ForRead), StyleBase).Name, name, StringComparison.OrdinalIgnoreCase) Then Return id
-                Next
-                Throw New ArgumentException("No style named " & name)
+                Dim id = Named(name, Function(o) DirectCast(o, StyleBase).Name)
+                If id.IsNull Then Throw New ArgumentException("No style named " & name)
+                Return id
             End Get
         End Property
     End Class

@@ -328,32 +328,35 @@ Namespace Autodesk.AutoCAD.Geometry
         End Operator
     End Structure
 
-    Public Class Point3dCollection
-        Inherits System.Collections.ObjectModel.Collection(Of Point3d)
+    ''' <summary>A list of values that also copies itself out as an array.</summary>
+    Public Class ValueCollection(Of T)
+        Inherits System.Collections.ObjectModel.Collection(Of T)
         Public Sub New()
         End Sub
-        Public Sub New(points As Point3d())
-            For Each p In points
-                Add(p)
-            Next
+        Public Sub New(values As IEnumerable(Of T))
+            MyBase.New(values.ToList())
         End Sub
-        Public Function ToArray() As Point3d()
+        Public Function ToArray() As T()
             Return Items.ToArray()
         End Function
     End Class
 
+    Public Class Point3dCollection
+        Inherits ValueCollection(Of Point3d)
+        Public Sub New()
+        End Sub
+        Public Sub New(points As Point3d())
+            MyBase.New(points)
+        End Sub
+    End Class
+
     Public Class Point2dCollection
-        Inherits System.Collections.ObjectModel.Collection(Of Point2d)
+        Inherits ValueCollection(Of Point2d)
         Public Sub New()
         End Sub
         Public Sub New(points As Point2d())
-            For Each p In points
-                Add(p)
-            Next
+            MyBase.New(points)
         End Sub
-        Public Function ToArray() As Point2d()
-            Return Items.ToArray()
-        End Function
     End Class
 
     Public Class DoubleCollection

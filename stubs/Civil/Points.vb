@@ -101,14 +101,13 @@ Namespace Autodesk.Civil.DatabaseServices
         End Sub
         Default Public Overloads ReadOnly Property Item(name As String) As ObjectId
             Get
-                For Each id In Ids
-                    If String.Equals(DirectCast(id.GetObject(OpenMode.ForRead), PointGroup).Name, name, StringComparison.OrdinalIgnoreCase) Then Return id
-                Next
-                Throw New ArgumentException("No point group named " & name)
+                Dim id = Named(name, Function(o) DirectCast(o, PointGroup).Name)
+                If id.IsNull Then Throw New ArgumentException("No point group named " & name)
+                Return id
             End Get
         End Property
         Public Function Contains(name As String) As Boolean
-            Return Ids.Any(Function(id) String.Equals(DirectCast(id.GetObject(OpenMode.ForRead), PointGroup).Name, name, StringComparison.OrdinalIgnoreCase))
+            Return Not Named(name, Function(o) DirectCast(o, PointGroup).Name).IsNull
         End Function
         Public Function Add(name As String) As ObjectId
             If Contains(name) Then Throw New ArgumentException("Point group exists: " & name)
