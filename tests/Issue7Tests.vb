@@ -91,6 +91,18 @@ Public Class Issue7Tests
         Assert.Equal(16, Texts("SEC-ELEV").Count)
     End Sub
 
+    <Fact>
+    Public Sub CLElev_StartOffTheInterval_LabelsFromTheFirstRoundStationOnTheRoad()
+        Dim a = Road("LATE", 0, 0, 100, 0)
+        DirectCast(a.GetObject(OpenMode.ForWrite), Alignment).StartingStation = 1030
+        Prof(a, "P", 1030, 20, 1130, 30)
+        RunCLElev({0}, False)
+        ' 1020 lies before the start and is skipped; 1040 ... 1120 sit 10 ... 90 along, z = 20 + 0.1 (station - 1030).
+        Dim labels = Texts("SEC-ELEV").OrderBy(Function(t) t.Position.X).ToList()
+        Assert.Equal({10.0, 30.0, 50.0, 70.0, 90.0}, labels.Select(Function(t) Math.Round(t.Position.X, 6)))
+        Assert.Equal({"21.00", "23.00", "25.00", "27.00", "29.00"}, labels.Select(Function(t) t.TextString))
+    End Sub
+
     ''' <summary>A TIN surface on the plane z = 100 + 0.1x + 0.05y over a 20-unit grid.</summary>
     Private Function Ground(name As String) As ObjectId
         Dim id = TinSurface.Create(Db, name)

@@ -109,6 +109,16 @@ Public Class Issue9Tests
     End Sub
 
     <Fact>
+    Public Sub GridReport_TurnedGrid_FillsEveryWholeCell()
+        ' Nodes (5i cos 30 - 5j sin 30, 5i sin 30 + 5j cos 30) inside the 20 x 20 square give seven whole cells,
+        ' (i, j) = (1, 0), (2, -1), (2, 0), (2, 1), (3, -1), (3, 0), (3, 1): each 2.5 x 25 = 62.5 of fill.
+        GridVolumeSurface.Create("GVOL", Plane("EG", 10), Plane("FG", 12.5), 5, 5, Math.PI / 6)
+        ShowAndDo(New frmVolumeSurface_GRID_Report(), Sub(f) DirectCast(f, frmVolumeSurface_GRID_Report).Command1.PerformClick())
+        Dim fills = Blocks("RDVCELLVOLUME").Select(Function(b) SumAttributes({b}.ToList(), "FILLVOLUME", "F=")).Where(Function(v) v <> 0)
+        Assert.Equal(Enumerable.Repeat(62.5, 7), fills)
+    End Sub
+
+    <Fact>
     Public Sub TriangleReport_ReportsEachTriangleAndTheTotals()
         Prism("VOL")
         For run = 1 To 2

@@ -70,7 +70,7 @@ Namespace Autodesk.Civil.DatabaseServices
         ''' <summary>The point at a station, offset to the right by offset.</summary>
         Public Sub PointLocation(station As Double, offset As Double, ByRef x As Double, ByRef y As Double)
             Dim d = station - StartingStation
-            If d < -0.000001 OrElse d > Length + 0.000001 Then Throw New ArgumentException("The station is outside the alignment.")
+            If d < -0.000001 OrElse d > Length + 0.000001 Then Throw New PointNotOnEntityException("The station is outside the alignment.")
             Dim acc = 0.0
             For i = 0 To Pieces.Count - 1
                 Dim s = Pieces(i), l = s.Length

@@ -158,9 +158,9 @@ Namespace Autodesk.Civil.DatabaseServices
         Public Overrides Function FindElevationAtXY(x As Double, y As Double) As Double
             Dim u, v As Double
             ToGrid(x, y, u, v)
-            ' A point on a grid line may lie in the cell below or to the left as well.
-            For Each i In {CInt(Math.Floor(u)), CInt(Math.Floor(u)) - 1}
-                For Each j In {CInt(Math.Floor(v)), CInt(Math.Floor(v)) - 1}
+            ' The cells on both sides of the nearest grid line: a point on a line lies in either.
+            For Each i In {CInt(Math.Round(u)), CInt(Math.Round(u)) - 1}
+                For Each j In {CInt(Math.Round(v)), CInt(Math.Round(v)) - 1}
                     For Each t In CellTriangles(i, j)
                         Dim z = New TinSurfaceTriangle(New TinSurfaceVertex(t(0)), New TinSurfaceVertex(t(1)), New TinSurfaceVertex(t(2))).ElevationAt(x, y)
                         If Not Double.IsNaN(z) Then Return z
