@@ -110,8 +110,9 @@ Public Class frmRotatePointsByObjects
                 ' direction.
                 If p1 = p2 Then Continue For
                 Ang = Math.Atan2(p2.Y - p1.Y, p2.X - p1.X)
-                ' Atan2 returns -pi to pi. Angles above pi/2 are turned by pi so text is not
-                ' upside down, e.g. 135° becomes -45°.
+                ' Atan2 returns -pi to pi, so it is first moved to 0 to 2pi. Angles between pi/2 and
+                ' 3pi/2 are turned by pi so text is not upside down, e.g. 135° to -45°, 225° to 45°.
+                If Ang < 0 Then Ang += 2 * Math.PI
                 If Ang > 3 * Math.PI / 2 Then
                 ElseIf Ang > Math.PI / 2 Then
                     Ang -= Math.PI

@@ -121,6 +121,19 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub RotatePointsByObjects_TurnsDownLeftDirectionsUpright()
+        AddEntity(New Line(New Point3d(330, 80, 0), New Point3d(300, 50, 0)))   ' runs at 225°
+        AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(40, 30, 0)))
+        Dim beside = AddPoint(New Point2d(315, 65.2), 0)
+        Dim atEnd = AddPoint(New Point2d(40.2, 30.1), 0)                        ' step back from the end: 216.87°
+        AddGroupOfAll("ALL")
+        ShowAndAnswer(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
+        ' 225° - 180° = 45°; 216.87° - 180° = 36.87° = atan(30 / 40).
+        SameAngle(Math.PI / 4, beside.MarkerRotation) : SameAngle(Math.PI / 4, beside.LabelRotation)
+        SameAngle(Math.Atan(0.75), atEnd.MarkerRotation) : SameAngle(Math.Atan(0.75), atEnd.LabelRotation)
+    End Sub
+
+    <Fact>
     Public Sub RotatePointsByAlignment_TurnsPointsToTheAlignmentDirection()
         MakeAlignment("CL")
         Dim onLine = AddPoint(New Point2d(50, 3), 0)
