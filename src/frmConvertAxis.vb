@@ -15,10 +15,10 @@ Friend Class frmConvertAxis
 				Call SelectObj()
 			End If
 			
-			If objSelSet.Length = 0 Then
+			If objSelSet?.Length = 0 Then
 				Call SelectObj()
 			End If
-			If Err.Number = 0 And objSelSet.Length > 0 Then
+			If Err.Number = 0 And objSelSet?.Length > 0 Then
 				Call fmake()
 				Me.Close()
 			Else
@@ -44,7 +44,7 @@ Friend Class frmConvertAxis
 		Me.Hide()
 		Try
 			objSelSet = AcadUtilsFunctions.CreateSelectionSet(vbCrLf & "\nSelect Polylines to convertion :", "*polyline", "*")
-			Me.lblSelected.Text = objSelSet.Length.ToString
+			Me.lblSelected.Text = If(objSelSet?.Length, 0).ToString
 			Me.Optlayer.Checked = False
 			Me.optman.Checked = True
 			

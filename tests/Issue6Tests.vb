@@ -195,6 +195,23 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub ConvertAxis_CancelledPickShowsTheFormAgain_OkThenAsksForASelection()
+        Dim shown = False, count = "", stillOpen = False
+        Dim msgs = ShowAndAnswer(New frmConvertAxis, Sub(w)
+                                                     w.optman.Checked = True
+                                                     Answer("")
+                                                     w.Command3.PerformClick()
+                                                     shown = w.Visible : count = w.lblSelected.Text
+                                                     Answer("")
+                                                     w.Command1.PerformClick()
+                                                     stillOpen = w.Visible
+                                                 End Sub)
+        Assert.True(shown) : Assert.Equal("0", count)
+        Assert.Equal({"Select Object(s) first"}, msgs)
+        Assert.True(stillOpen)
+    End Sub
+
+    <Fact>
     Public Sub MissingPointGroupOrAlignment_IsReportedAndNothingChanges()
         Dim p = AddPoint(New Point2d(1, 1), 0)
         ShowAndAnswer(New frmPoints_LS_Offs, Sub(w) w.Button1.PerformClick())
