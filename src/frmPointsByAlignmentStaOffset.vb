@@ -116,7 +116,7 @@ Public Class frmPointsByAlignmentStaOffset
                     Try
                         dis = CDbl(oCSV.cell(i, 0))
                     Catch ex As ArgumentException
-                    Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                    Catch ex As System.Exception
                         dis = -999
                     End Try
                     os = -999 : el = -999
@@ -124,13 +124,13 @@ Public Class frmPointsByAlignmentStaOffset
                         Try
                             os = CDbl(oCSV.cell(i, n))
                         Catch ex As ArgumentException
-                        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                        Catch ex As System.Exception
                             os = -999
                         End Try
                         Try
                             el = CDbl(oCSV.cell(i, n + 1))
                         Catch ex As ArgumentException
-                        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                        Catch ex As System.Exception
                             el = -999
                         End Try
                         ' One point is made per row and pair, only when distance, offset and

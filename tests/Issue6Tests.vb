@@ -62,6 +62,20 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub PointsByAOE_SkipsUnparsedFields_GoodRowsStillMakePoints()
+        MakeAlignment("CL")
+        Dim csv = TempFile("aoe-header.csv", "Station,Offset,Elevation", "10,5,100", "20", "30,-5,99")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        ' Header and the short row "20" are skipped; on the east line station s, offset o (right) lies at (s, -o).
+        Dim pts = ModelSpace(Of CogoPoint)().OrderBy(Function(p) p.PointNumber).Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(10.0, -5.0, 100.0), (30.0, 5.0, 99.0)}, pts)
+    End Sub
+
+    <Fact>
     Public Sub ReportPointsByAlignment_ListsSortedByStationAndExports()
         MakeAlignment("CL")
         AddPoint(New Point2d(50, 3), 7)
