@@ -54,6 +54,9 @@ Public Class frmPointAndSurfaceElevation
                 Dim oPointsGroup As PointGroup = Civil3DApp.ReadPointsGroup(comboPointGroups.Text, OpenMode.ForRead)
                 Dim oAlign As Autodesk.Civil.DatabaseServices.Alignment = Civil3DApp.fReadAlignment(Me.ComboAlign.Text, OpenMode.ForRead)
                 Dim oSurf As Autodesk.Civil.DatabaseServices.Surface = Civil3DApp.fOpenSurface(comboSurf.Text, OpenMode.ForRead)
+                oPGName = If(oPointsGroup Is Nothing, "", oPointsGroup.Name)
+                oSurfName = If(oSurf Is Nothing, "", oSurf.Name)
+                oAliName = If(oAlign Is Nothing, "", oAlign.Name)
                 dTable = New System.Data.DataTable
                 ' Number, Station and Difference are typed columns, so the grid sorts them
                 ' numerically; the untyped columns hold text.

@@ -200,6 +200,15 @@ Public Class Issue5Tests
     End Sub
 
     <Fact>
+    Public Sub PointsVsSurface_TableTitleNamesTheGroupAndSurfaceUsed()
+        ComparePoints()
+        Answer("100,200")
+        ShowAndDo(New frmPointAndSurfaceElevation, Sub(f) DirectCast(f, frmPointAndSurfaceElevation).Button2.PerformClick())
+        ' No alignment in the drawing, so only group ALL and surface EG are named.
+        Assert.Equal("Point report" & vbCrLf & "Point Group: ALL" & vbCrLf & "Surface: EG", ModelSpace(Of Table)().Single().Cells(0, 0).TextString)
+    End Sub
+
+    <Fact>
     Public Sub PointsVsSurface_WithAlignmentDrawsTableWithStationOffset_NoGroupListsNothing()
         ComparePoints()
         Dim axis = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(40, 0, 0)))
@@ -208,7 +217,7 @@ Public Class Issue5Tests
         ShowAndDo(New frmPointAndSurfaceElevation, Sub(f) DirectCast(f, frmPointAndSurfaceElevation).Button2.PerformClick())
         Dim t = ModelSpace(Of Table)().Single()
         Assert.Equal(New Point3d(100, 200, 0), t.Position)
-        Assert.Equal("Point report", t.Cells(0, 0).TextString)
+        Assert.Equal("Point report" & vbCrLf & "Point Group: ALL" & vbCrLf & "Surface: EG" & vbCrLf & "Alignment: East", t.Cells(0, 0).TextString)
         Assert.Equal({"Number", "X", "Y", "Station", "Offset", "Point Elev.", "Surface Elev.", "Difference"}, Enumerable.Range(0, t.Columns).Select(Function(c) t.Cells(1, c).TextString))
         ' Point 1 (5, 5) lies 5 m along the alignment, 5 m to its left; point 3 is beyond its end.
         Assert.Equal({"5", (-5.0).ToString("0.00")}, {t.Cells(2, 3).TextString, t.Cells(2, 4).TextString})
