@@ -62,6 +62,20 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub PointsByAOE_SkipsUnparsedFields_GoodRowsStillMakePoints()
+        MakeAlignment("CL")
+        Dim csv = TempFile("aoe-header.csv", "Station,Offset,Elevation", "10,5,100", "20", "30,-5,99")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        ' Header and the short row "20" are skipped; on the east line station s, offset o (right) lies at (s, -o).
+        Dim pts = ModelSpace(Of CogoPoint)().OrderBy(Function(p) p.PointNumber).Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(10.0, -5.0, 100.0), (30.0, 5.0, 99.0)}, pts)
+    End Sub
+
+    <Fact>
     Public Sub ReportPointsByAlignment_ListsSortedByStationAndExports()
         MakeAlignment("CL")
         AddPoint(New Point2d(50, 3), 7)
@@ -118,6 +132,19 @@ Public Class Issue6Tests
         ' 135° would read upside down, so it is turned to -45°.
         Assert.Equal(-Math.PI / 4, p2.MarkerRotation, 9)
         Assert.Equal(0.0, p3.MarkerRotation)
+    End Sub
+
+    <Fact>
+    Public Sub RotatePointsByObjects_TurnsDownLeftDirectionsUpright()
+        AddEntity(New Line(New Point3d(330, 80, 0), New Point3d(300, 50, 0)))   ' runs at 225°
+        AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(40, 30, 0)))
+        Dim beside = AddPoint(New Point2d(315, 65.2), 0)
+        Dim atEnd = AddPoint(New Point2d(40.2, 30.1), 0)                        ' step back from the end: 216.87°
+        AddGroupOfAll("ALL")
+        ShowAndAnswer(New frmRotatePointsByObjects, Sub(w) w.cmdOK.PerformClick())
+        ' 225° - 180° = 45°; 216.87° - 180° = 36.87° = atan(30 / 40).
+        SameAngle(Math.PI / 4, beside.MarkerRotation) : SameAngle(Math.PI / 4, beside.LabelRotation)
+        SameAngle(Math.Atan(0.75), atEnd.MarkerRotation) : SameAngle(Math.Atan(0.75), atEnd.LabelRotation)
     End Sub
 
     <Fact>
@@ -179,6 +206,23 @@ Public Class Issue6Tests
         Assert.True(stillOpen)
         Assert.Empty(ModelSpace(Of Alignment)())
         Assert.Single(ModelSpace(Of Polyline)())
+    End Sub
+
+    <Fact>
+    Public Sub ConvertAxis_CancelledPickShowsTheFormAgain_OkThenAsksForASelection()
+        Dim shown = False, count = "", stillOpen = False
+        Dim msgs = ShowAndAnswer(New frmConvertAxis, Sub(w)
+                                                     w.optman.Checked = True
+                                                     Answer("")
+                                                     w.Command3.PerformClick()
+                                                     shown = w.Visible : count = w.lblSelected.Text
+                                                     Answer("")
+                                                     w.Command1.PerformClick()
+                                                     stillOpen = w.Visible
+                                                 End Sub)
+        Assert.True(shown) : Assert.Equal("0", count)
+        Assert.Equal({"Select Object(s) first"}, msgs)
+        Assert.True(stillOpen)
     End Sub
 
     <Fact>
