@@ -84,7 +84,7 @@ Public Class Issue6Tests
         AddPoint(onArc, 9)
         AddPoint(New Point2d(-20, 0), 1)  ' before the start: placed nowhere
         AddGroupOfAll("ALL")
-        Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.txt")
+        Dim outFile = TempFile("report.txt")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
         Dim rows As New List(Of String)
         ShowAndAnswer(New frmPoints_LS_Offs, Sub(w)
@@ -107,7 +107,7 @@ Public Class Issue6Tests
         MakeAlignment("CL")
         AddPoint(New Point2d(60, 2.5), 5)
         AddGroupOfAll("ALL")
-        Dim outFile = Path.Combine(Path.GetTempPath(), "c3dil-tests", "report.reg")
+        Dim outFile = TempFile("report.reg")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
         ShowAndAnswer(New frmPoints_LS_Offs, Sub(w)
                                          Assert.False(w.cmdExport.Enabled)
