@@ -91,6 +91,24 @@ Public Class Issue7Tests
         Assert.Equal(16, Texts("SEC-ELEV").Count)
     End Sub
 
+    <Fact>
+    Public Sub CLElev_TwoProfilesTickedWithErase_EveryProfileKeepsItsLabels()
+        Dim a1 = Road("A1", 0, 0, 100, 0)
+        Prof(a1, "P1", 0, 10, 100, 30)
+        Prof(a1, "P2", 0, 50, 100, 50)
+        ' Run twice with erase ticked as the form opens: the second run replaces the first's labels.
+        For run = 1 To 2
+            ShowAndDo(New frmCLElsv(), Sub(f)
+                                           Assert.True(f.chkErace.Checked)
+                                           f.AxisTree.Nodes(0).Checked = True
+                                           f.cmdOK.PerformClick()
+                                       End Sub)
+        Next
+        ' Stations 0, 20, ..., 100: P1 = 10 + 0.2 s gives 10, 14, ..., 30; P2 is 50 at all six.
+        Assert.Equal("10.00 14.00 18.00 22.00 26.00 30.00" & String.Concat(Enumerable.Repeat(" 50.00", 6)),
+                     String.Join(" ", Texts("SEC-ELEV").Select(Function(x) x.TextString).OrderBy(Function(x) x)))
+    End Sub
+
     ''' <summary>A TIN surface on the plane z = 100 + 0.1x + 0.05y over a 20-unit grid.</summary>
     Private Function Ground(name As String) As ObjectId
         Dim id = TinSurface.Create(Db, name)
@@ -197,6 +215,21 @@ Public Class Issue7Tests
         Assert.Equal({"Select 3d Polylines first"}, msgs)
         Assert.Empty(Profiles(a1))
     End Sub
+    <Fact>
+    Public Sub PLine2Plof_CancelledSelection_ShowsTheFormAgain_NextSelectionWorks()
+        Road("A1", 0, 0, 100, 0)
+        Dim pl = Poly3d(0, 5, 10, 100, 2, 8)
+        ' The first pick is cancelled (empty answer), the second picks the polyline.
+        Answer("", Handle(pl))
+        ShowAndDo(New frmPLine2Plof(), Sub(f)
+                                           f.cmdSelect.PerformClick()
+                                           Assert.True(f.Visible)
+                                           Assert.Equal("Selected :0 polylines", f.lblSelected.Text)
+                                           f.cmdSelect.PerformClick()
+                                           Assert.Equal("Selected :1 polylines", f.lblSelected.Text)
+                                       End Sub)
+    End Sub
+
     Private Function Marks(Of T As Autodesk.AutoCAD.DatabaseServices.Entity)() As List(Of T)
         Return ModelSpace(Of T)().Where(Function(e) e.Layer = "C-ROAD-JUNCTION").ToList()
     End Function
@@ -254,5 +287,20 @@ Public Class Issue7Tests
         Assert.All(Marks(Of Line)(), Sub(l) Assert.True(l.StartPoint.Y < 2000))
         ' The flag block is defined once.
         Assert.True(DirectCast(Db.BlockTableId.GetObject(OpenMode.ForRead), BlockTable).Has("RDVFLAG"))
+    End Sub
+    <Fact>
+    Public Sub Junctions_RoadCrossingTwice_EachFlagLineSpansOnlyItsCrossing()
+        Dim ra = Road("R-A", 0, 0, 200, 0)
+        Prof(ra, "PA", 0, 20, 200, 20)
+        Dim z = Road("Z", 40, -50, 70, 50, 100, -50)
+        ' Z's legs are 104.4 long: it crosses R-A at its stations 52.2 (55,0) and 156.6 (85,0), where Z is 10 and 30.
+        Prof(z, "PZ", 0, 10, 60, 10, 150, 30, 200, 30)
+        ProfileView.Create(ra, New Point3d(0, 1000, 0))
+        ProfileView.Create(z, New Point3d(500, 1000, 0))
+        Call New clsAlignmentJunctions().DrawJunctions()
+        ' R-A's view (from 20, ten to one): at 55 from 10 to R-A's 20 (y 900-1000); at 85 from 20 to 30 (y 1000-1100).
+        Dim lines = Marks(Of Line)()
+        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(55, 900, 0) AndAlso l.EndPoint = New Point3d(55, 1000, 0))
+        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(85, 1000, 0) AndAlso l.EndPoint = New Point3d(85, 1100, 0))
     End Sub
 End Class
