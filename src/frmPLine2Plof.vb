@@ -63,7 +63,7 @@ Friend Class frmPLine2Plof
         Me.Hide()
         Try
             fSelect3DPlines()
-            lblSelected.Text = "Selected :" & oSelSet.Length & " polylines"
+            lblSelected.Text = "Selected :" & If(oSelSet Is Nothing, 0, oSelSet.Length) & " polylines"
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         End Try
