@@ -94,13 +94,13 @@ Public Class clsAlignmentJunctions
         dObjOffset2 = 0
         dObjElev2 = 0
         dMinElev = 0
-        ' The starting values are inverted so that the first real elevation replaces both minimum
-        ' and maximum.
-        dMinElev = 9999999
-        dMaxElev = -999
         Try
             For i = 0 To iCount - 1
                 ptTmp = points(i)
+                ' The starting values are inverted so that the first real elevation replaces both minimum
+                ' and maximum.
+                dMinElev = 9999999
+                dMaxElev = -999
                 ' Only the two stations are used. Both calls write their offset into the same
                 ' scratch variable.
                 oAlign1.StationOffset(ptTmp.X, ptTmp.Y, dAlign1sta, dObjOffset2)
