@@ -121,6 +121,8 @@ Friend Class frmCLElsv
                             If Nd1.Tag = "AXIS" Then
                                 Dim Nd2 As System.Windows.Forms.TreeNode = Nd1
                                 Dim Ax As String = Nd2.Text
+                                ' The earlier labels of an alignment with a ticked profile are erased once, before its profiles are labelled.
+                                If chkErace.Checked And Nd2.Nodes.Cast(Of TreeNode)().Any(Function(n) n.Checked) Then Call DeleteByXData(Ax)
                                 For Each Nd3 As System.Windows.Forms.TreeNode In Nd2.Nodes
                                     If Nd3.Checked Then
                                         Dim ProfName As String = Nd3.Text
@@ -207,9 +209,6 @@ NextAlignment:
         oProfile = Civil3DApp.fReadProfile(oAlignment, cLSName, OpenMode.ForRead)
         If oProfile Is Nothing Then Exit Sub
 
-		' Erasing matches only the alignment name, so it removes labels of every profile of that
-		' alignment, not just this one.
-		If chkErace.Checked Then Call DeleteByXData(cAxName)
 		
 		Dim dIncrement As Double = oAlignment.StationIndexIncrement
 		' A zero increment would make the snapping loops and the station loop never end.
