@@ -300,7 +300,7 @@ Public Class Issue7Tests
         Call New clsAlignmentJunctions().DrawJunctions()
         ' R-A's view (from 20, ten to one): at 55 from 10 to R-A's 20 (y 900-1000); at 85 from 20 to 30 (y 1000-1100).
         Dim lines = Marks(Of Line)()
-        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(55, 900, 0) AndAlso l.EndPoint = New Point3d(55, 1000, 0))
-        Assert.Contains(lines, Function(l) l.StartPoint = New Point3d(85, 1000, 0) AndAlso l.EndPoint = New Point3d(85, 1100, 0))
+        Assert.Contains(lines, Function(l) l.StartPoint.IsEqualTo(New Point3d(55, 900, 0)) AndAlso l.EndPoint.IsEqualTo(New Point3d(55, 1000, 0)))
+        Assert.Contains(lines, Function(l) l.StartPoint.IsEqualTo(New Point3d(85, 1000, 0)) AndAlso l.EndPoint.IsEqualTo(New Point3d(85, 1100, 0)))
     End Sub
 End Class
