@@ -50,7 +50,8 @@ Partial Public Class clsCrossSectionAnnotation
 		Dim objTrans As Transaction = Nothing
 		Dim bOriginaltrans As Boolean = False
 
-		''
+		' The command runs in the session context, so the document is locked here while the labels are written.
+		Using oLock As DocumentLock = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
 		acd.GetTransaction(objTrans, bOriginaltrans)
 
 		''
@@ -93,6 +94,7 @@ Partial Public Class clsCrossSectionAnnotation
 
 			''
 			If bOriginaltrans Then objTrans.Commit()
+		End Using
 		End Using
 		Return iAnnotated
 
