@@ -198,11 +198,9 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 If Not CellList(i, j).bExist Then Continue For
                 Dim n1 As tGridNode = NodeList(i, j), n2 As tGridNode = NodeList(i, j + 1)
                 Dim n3 As tGridNode = NodeList(i + 1, j + 1), n4 As tGridNode = NodeList(i + 1, j)
-                CellList(i, j).dFill = -999
-                CellList(i, j).dCut = -999
-                If n1.dDiff = -999 Or n2.dDiff = -999 Or n3.dDiff = -999 Or n4.dDiff = -999 Then Continue For
                 CellList(i, j).dFill = 0
                 CellList(i, j).dCut = 0
+                If n1.dDiff = -999 Or n2.dDiff = -999 Or n3.dDiff = -999 Or n4.dDiff = -999 Then Continue For
                 For Each oTri As tGridNode() In {New tGridNode() {n1, n2, n3}, New tGridNode() {n1, n3, n4}}
                     Dim oItem As TINVolTriang
                     TriClean(oItem)

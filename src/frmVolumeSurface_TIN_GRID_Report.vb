@@ -26,7 +26,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
     End Structure
 
     ''' <summary>
-    ''' One grid cell. -999 in dFill or dCut is printed as zero in the cell block.
+    ''' One grid cell. dFill and dCut stay 0 unless all four of its nodes lie on the surface.
     ''' </summary>
     Private Structure tVolumeCell
         Dim po As Point3d
@@ -241,8 +241,6 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
                 CellList(i, j).lCol = j
                 CellList(i, j).cRow = Row2Letter(i)
                 CellList(i, j).po = pC
-                CellList(i, j).dFill = -999
-                CellList(i, j).dCut = -999
                 If SurfZ(oVolSurf, pC) = -999 Then Continue For
                 CellList(i, j).bExist = True
                 NodeList(i, j).bExist = True : NodeList(i, j + 1).bExist = True

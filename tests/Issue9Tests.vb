@@ -149,6 +149,44 @@ Public Class Issue9Tests
         Assert.Equal(200, SumAttributes(cells, "FILLVOLUME", "F="), 6)
     End Sub
 
+    ''' <summary>A TIN through the corners, each at elevation z(x).</summary>
+    Private Function Tin(name As String, z As Func(Of Double, Double), ParamArray corners As Point2d()) As ObjectId
+        Dim id = TinSurface.Create(Db, name)
+        Dim pts As New Point3dCollection()
+        For Each c In corners
+            pts.Add(New Point3d(c.X, c.Y, z(c.X)))
+        Next
+        DirectCast(id.GetObject(OpenMode.ForWrite), TinSurface).AddVertices(pts)
+        Return id
+    End Function
+
+    ''' <summary>The last row's running cut and fill of the newest grid cells table; no cell reads -999.</summary>
+    Private Function GridTotals() As String()
+        Dim t = ModelSpace(Of Table)().Last(Function(x) x.Columns = 6)
+        For r = 3 To t.Rows - 1
+            Assert.NotEqual((-999.0).ToString("0.00"), t.Cells(r, 2).TextString)
+        Next
+        Return {t.Cells(t.Rows - 1, 4).TextString, t.Cells(t.Rows - 1, 5).TextString}
+    End Function
+
+    <Fact>
+    Public Sub GridTables_CellsPartlyOffTheSurfaceCountZero()
+        ' Difference -2 + 0.2 (x - 100) over [100,130] x [200,220]; cells of 10 from (95,195):
+        ' only (105-115, 205-215) cut 25 / fill 25 and (115-125, 205-215) fill 2 * 100 are whole.
+        Dim rect = {New Point2d(100, 200), New Point2d(130, 200), New Point2d(130, 220), New Point2d(100, 220)}
+        TinVolumeSurface.Create("V", Tin("EG", Function(x) 50, rect), Tin("FG", Function(x) 48 + 0.2 * (x - 100), rect))
+        ShowAndDo(New frmVolumeSurface_TIN_GRID_Report(), Sub(r)
+                                                              r.txtXbase.Text = "95" : r.txtYbase.Text = "195" : r.TextStepX.Text = "10" : r.TextStepY.Text = "10"
+                                                              r.cmdOK.PerformClick()
+                                                          End Sub)
+        Assert.Equal({(25.0).ToString("0.00"), (225.0).ToString("0.00")}, GridTotals())
+        ' Base over y >= x - 5 on a grid of 10: nodes (10,0) and (20,10) are off, so of the three
+        ' cells with a centre only (0-10, 10-20) is whole: fill 2.5 * 100.
+        GridVolumeSurface.Create("G", Tin("EG2", Function(x) 10, New Point2d(0, -5), New Point2d(0, 20), New Point2d(25, 20)), Plane("FG2", 12.5), 10, 10, 0)
+        ShowAndDo(New frmVolumeSurface_GRID_Report(), Sub(r) r.Command1.PerformClick())
+        Assert.Equal({(0.0).ToString("0.00"), (250.0).ToString("0.00")}, GridTotals())
+    End Sub
+
     <Fact>
     Public Sub NoVolumeSurface_EachReportWarnsAndDrawsNothing()
         Plane("EG", 10)
