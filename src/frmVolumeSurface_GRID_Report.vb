@@ -63,9 +63,9 @@ Partial Friend Class frmVolumeSurface_GRID_Report
             Exit Sub
         End If
 
-        ' Earlier annotation of this surface is erased before the new set is drawn, so a second
-        ' run does not leave two copies.
-        DeleteByXData(comboGrid.Text)
+        ' With "Erase Previous Annotation" ticked, earlier annotation of this surface is erased
+        ' before the new set is drawn, so a second run does not leave two copies.
+        If chkErasePre.Checked Then DeleteByXData(comboGrid.Text)
 
         DrawVolGrid(comboGrid.Text)
         Me.Close()

@@ -188,6 +188,19 @@ Public Class Issue9Tests
     End Sub
 
     <Fact>
+    Public Sub GridReport_KeepsTheEarlierAnnotationWhenEraseIsUnticked()
+        GridVolumeSurface.Create("GVOL", Plane("EG", 10), Plane("FG", 12.5), 10, 10, 0)
+        For run = 1 To 2
+            ShowAndDo(New frmVolumeSurface_GRID_Report(), Sub(r)
+                                                              r.chkErasePre.Checked = False
+                                                              r.Command1.PerformClick()
+                                                          End Sub)
+        Next
+        ' 20 x 20 on a grid of 10: 2 x 2 cells a run, both runs kept.
+        Assert.Equal(8, Blocks("RDVCELLVOLUME").Count)
+    End Sub
+
+    <Fact>
     Public Sub NoVolumeSurface_EachReportWarnsAndDrawsNothing()
         Plane("EG", 10)
         For Each form As Form In {New frmVolumeSurface_TIN_GRID_Report(), New frmVolumeSurface_GRID_Report(), New frmVolumeSurface_TRIANGLE_Report()}
