@@ -90,11 +90,11 @@ Friend Class frmViewPortGridForm
                 clsViewPortCoordsFrame_Renamed.dInterval = dInterval
                 clsViewPortCoordsFrame_Renamed.bDrawSymbols = ChkGridSym.Checked
                 clsViewPortCoordsFrame_Renamed.bDrawLines = ChkGridLines.Checked
-                clsViewPortCoordsFrame_Renamed.bDrawNortz = True
+                clsViewPortCoordsFrame_Renamed.bDrawNortz = ChkNorth.Checked
                 clsViewPortCoordsFrame_Renamed.dTextSize = dTextSize
 
                 ' Clearing "Draw Viewport Grid" overrides both the symbol and line choices.
-                ' bDrawNortz stays True either way.
+                ' bDrawNortz follows its own box either way.
                 If chkDrawGrid.Checked = False Then
                     clsViewPortCoordsFrame_Renamed.bDrawSymbols = False
                     clsViewPortCoordsFrame_Renamed.bDrawLines = False

@@ -145,6 +145,14 @@ Public Class Issue10Tests
     End Sub
 
     <Fact>
+    Public Sub ViewGridAnnot_NoNorthArrowWhenUnticked()
+        Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 120, New Point2d(184250, 665400), 240, 0)
+        RunForm(Handle(vp.ObjectId), Sub(f) f.ChkNorth.Checked = False)
+        ' Only the markers on the two crossings (184200 and 184400 on 665400) are left.
+        Assert.Equal({"VPCGRID", "VPCGRID"}, Tagged(Of BlockReference)(vp).Select(Function(b) b.Name))
+    End Sub
+
+    <Fact>
     Public Sub ViewGridAnnot_NoViewportPicked_DrawsNothing()
         Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 120, New Point2d(184250, 665400), 240, 0)
         Dim notAViewport = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
