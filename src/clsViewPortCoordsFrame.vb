@@ -629,7 +629,7 @@ Public Class clsViewPortCoordsFrame
         Return rvalue.ToString("000")
     End Function
 
-    Private Function RoundUpToInterval(ByRef dvalue As Object, ByRef Interval As Short) As Double
+    Private Function RoundUpToInterval(ByRef dvalue As Object, ByRef Interval As Double) As Double
         ' Distance up to the next multiple. For example, 1234 with 100 gives 66, so the first line
         ' is at 1300. An exact multiple such as 1200 gives a full 100, so the edge value itself is
         ' skipped.

@@ -153,6 +153,23 @@ Public Class Issue10Tests
     End Sub
 
     <Fact>
+    Public Sub ViewGridAnnot_LinesFallOnWholeMultiplesOfTheIntervalAsGiven()
+        ' 100 mm at scale 0.3 = 333.33: the 333.33 x 200 window about (10000, 20000) holds x = 10000 and y = 20000 only.
+        Dim vp1 = AddViewport(New Point3d(150, 100, 0), 100, 60, New Point2d(10000, 20000), 200, 0)
+        ' 100 mm at scale 0.002 = 50000: the 100000 x 50000 window about (175000, 430000) holds x = 150000, 200000 and y = 450000.
+        Dim vp2 = AddViewport(New Point3d(400, 100, 0), 200, 100, New Point2d(175000, 430000), 50000, 0)
+        RunForm(Handle(vp1.ObjectId))
+        RunForm(Handle(vp2.ObjectId))
+        Dim xs As List(Of Double) = Nothing, ys As List(Of Double) = Nothing
+        ReadLabels(vp1, xs, ys)
+        Assert.Equal({10000.0, 10000}, xs)
+        Assert.Equal({20000.0, 20000}, ys)
+        ReadLabels(vp2, xs, ys)
+        Assert.Equal({150000.0, 150000, 200000, 200000}, xs.OrderBy(Function(v) v))
+        Assert.Equal({450000.0, 450000}, ys)
+    End Sub
+
+    <Fact>
     Public Sub ViewGridAnnot_NoViewportPicked_DrawsNothing()
         Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 120, New Point2d(184250, 665400), 240, 0)
         Dim notAViewport = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
