@@ -6,13 +6,7 @@ Public Class Issue9Tests
 
     ''' <summary>A TIN over the square (0,0)-(20,20) whose elevation is z0 + slope * (x - 10).</summary>
     Private Function Plane(name As String, z0 As Double, Optional slope As Double = 0) As ObjectId
-        Dim id = TinSurface.Create(Db, name)
-        Dim pts As New Point3dCollection()
-        For Each xy In {New Point2d(0, 0), New Point2d(20, 0), New Point2d(20, 20), New Point2d(0, 20)}
-            pts.Add(New Point3d(xy.X, xy.Y, z0 + slope * (xy.X - 10)))
-        Next
-        DirectCast(id.GetObject(OpenMode.ForWrite), TinSurface).AddVertices(pts)
-        Return id
+        Return Tin(name, Function(x) z0 + slope * (x - 10), New Point2d(0, 0), New Point2d(20, 0), New Point2d(20, 20), New Point2d(0, 20))
     End Function
 
     ''' <summary>Base at 10 and comparison at 12.5 over 20 x 20: a prism of 1000 in fill.</summary>
