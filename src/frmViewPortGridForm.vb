@@ -75,7 +75,7 @@ Friend Class frmViewPortGridForm
         ' work is committed below.
         acd.GetTransaction(AcadMinimalTrans, boolTrans)
 
-        Using AcadMinimalTrans
+        Using If(boolTrans, AcadMinimalTrans, Nothing)
 
             ' If the pick is cancelled or fails, nothing is drawn, but the commit check still
             ' runs.

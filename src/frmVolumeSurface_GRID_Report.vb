@@ -1672,7 +1672,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
         ' commits.
         acd.GetTransaction(tm, bTransStarted)
         Try
-            Using tm
+            Using If(bTransStarted, tm, Nothing)
                 ' Get block table
                 Dim btbl As BlockTable = tm.GetObject(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 ' Get model record
@@ -1886,7 +1886,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
         Dim bTransStarted As Boolean = False
         acd.GetTransaction(tm, bTransStarted)
         Try
-            Using tm
+            Using If(bTransStarted, tm, Nothing)
                 ' Get block table
                 Dim btbl As BlockTable = tm.GetObject(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 ' Get model record

@@ -1268,7 +1268,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim bCommit As Boolean = False
         acd.GetTransaction(oTr, bCommit)
         Try
-            Using oTr
+            Using If(bCommit, oTr, Nothing)
                 Dim bt As BlockTable = oTr.GetObject(acApp.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = oTr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     btr.AppendEntity(Tabl)
@@ -1449,7 +1449,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim bCommit As Boolean = False
         acd.GetTransaction(oTr, bCommit)
         Try
-            Using oTr
+            Using If(bCommit, oTr, Nothing)
                 Dim bt As BlockTable = oTr.GetObject(acApp.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = oTr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     btr.AppendEntity(Tabl)
