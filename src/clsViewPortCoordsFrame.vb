@@ -90,6 +90,7 @@ Public Class clsViewPortCoordsFrame
         ' The application name has to be registered before xdata using it can be attached to any
         ' entity.
         AcadUtilsFunctions.WriteRegApp("RDVVPGRID")
+        _xdata = New ResultBuffer()
         _xdata.Add(New TypedValue(1001, "RDVVPGRID"))
         _xdata.Add(New TypedValue(1000, oVp.Handle.ToString))
 
