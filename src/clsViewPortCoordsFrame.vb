@@ -256,9 +256,9 @@ Public Class clsViewPortCoordsFrame
                 End If
                 angf = AcadUtilsFunctions.AngleFromXaxis(p1f, p2f)
 
-                ' Marker rotation is the grid line's paper angle minus 90°. Symbols then follow
-                ' the viewport twist.
-                brot = angf - (90 * (Math.PI / 180))
+                ' Marker rotation is the grid line's paper angle plus 90°, the same as a horizontal
+                ' line's angle, so symbols and the north arrow follow the viewport twist.
+                brot = angf + (90 * (Math.PI / 180))
 
                 myLine = New Autodesk.AutoCAD.DatabaseServices.Line(p1f, p2f)
                 myLine.Layer = cGridLayer
@@ -307,7 +307,7 @@ Public Class clsViewPortCoordsFrame
 
                 angf = AcadUtilsFunctions.AngleFromXaxis(p1f, p2f)
                 ' brot keeps the angle of the last line handled. That is a horizontal line
-                ' whenever one exists, otherwise the last vertical one.
+                ' whenever one exists, otherwise the last vertical one turned by 90°.
                 brot = angf
 
 

@@ -170,6 +170,15 @@ Public Class Issue10Tests
     End Sub
 
     <Fact>
+    Public Sub ViewGridAnnot_NorthArrowPointsNorthWithOnlyVerticalGridLines()
+        ' 1:2 window 400 x 40 about (184250, 665450): x = 184200 and 184400 fall inside, no multiple of 200 in y.
+        Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 20, New Point2d(184250, 665450), 40, 0)
+        RunForm(Handle(vp.ObjectId))
+        Dim north = Tagged(Of BlockReference)(vp).Single(Function(b) b.Name = "VPCNORTH")
+        Assert.Equal(1.0, Math.Cos(north.Rotation), 6)
+    End Sub
+
+    <Fact>
     Public Sub ViewGridAnnot_NoViewportPicked_DrawsNothing()
         Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 120, New Point2d(184250, 665400), 240, 0)
         Dim notAViewport = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
