@@ -618,15 +618,15 @@ Public Class clsViewPortCoordsFrame
 
     Private Function FormatUpperString(ByRef lvalue As Double) As String
         ' Thousands part as at least three digits. For example, 184300 gives "184".
-        Dim dvalue As Integer = Int(lvalue / 1000)
+        Dim dvalue As Integer = Int(Math.Round(lvalue) / 1000)
         Return dvalue.ToString("000")
     End Function
 
     Private Function FormatLowerString(ByRef lvalue As Double) As String
-        Dim dvalue As Integer = Int(lvalue / 1000)
+        Dim dvalue As Integer = Int(Math.Round(lvalue) / 1000)
         ' Remainder below the thousand. For example, 184300 gives 300, shown as "300", and 184050
         ' gives "050".
-        Dim rvalue As Integer = lvalue - (dvalue * 1000)
+        Dim rvalue As Integer = Math.Round(lvalue) - (dvalue * 1000)
         Return rvalue.ToString("000")
     End Function
 

@@ -179,6 +179,14 @@ Public Class Issue10Tests
     End Sub
 
     <Fact>
+    Public Sub ViewGridAnnot_AWholeThousandReadsAsTheNextThousandAnd000()
+        ' 1:3.5 (interval 350) about (13961, 20000): the lines x = 14000 and y = 19950, 14000 computed a hair below.
+        Dim vp = AddViewport(New Point3d(150, 100, 0), 100, 60, New Point2d(13961, 20000), 210, 0)
+        RunForm(Handle(vp.ObjectId))
+        Assert.Equal({"000", "000", "014", "014", "019", "019", "950", "950"}, Tagged(Of DBText)(vp).Select(Function(t) t.TextString).OrderBy(Function(t) t))
+    End Sub
+
+    <Fact>
     Public Sub ViewGridAnnot_NoViewportPicked_DrawsNothing()
         Dim vp = AddViewport(New Point3d(150, 100, 0), 200, 120, New Point2d(184250, 665400), 240, 0)
         Dim notAViewport = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
