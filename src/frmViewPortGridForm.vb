@@ -84,6 +84,7 @@ Friend Class frmViewPortGridForm
                 oVp = TryCast(AcadMinimalTrans.GetObject( _
                         per.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),  _
                                 Autodesk.AutoCAD.DatabaseServices.Viewport)
+                If oVp Is Nothing Then ed.WriteMessage(vbCrLf & "The selected object is not a viewport.")
 
                 Dim clsViewPortCoordsFrame_Renamed As New clsViewPortCoordsFrame
                 clsViewPortCoordsFrame_Renamed.oVp = oVp
