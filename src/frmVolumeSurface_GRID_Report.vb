@@ -128,9 +128,9 @@ Partial Friend Class frmVolumeSurface_GRID_Report
 
 
         Catch ex As Autodesk.Civil.CivilException
-
+            MsgBox(ex.Message, vbExclamation + vbOKOnly, "GRID Volume Report")
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+            MsgBox(ex.Message, vbExclamation + vbOKOnly, "GRID Volume Report")
         End Try
 
     End Sub
