@@ -90,6 +90,7 @@ Public Class clsViewPortCoordsFrame
         ' The application name has to be registered before xdata using it can be attached to any
         ' entity.
         AcadUtilsFunctions.WriteRegApp("RDVVPGRID")
+        _xdata = New ResultBuffer()
         _xdata.Add(New TypedValue(1001, "RDVVPGRID"))
         _xdata.Add(New TypedValue(1000, oVp.Handle.ToString))
 
@@ -255,9 +256,9 @@ Public Class clsViewPortCoordsFrame
                 End If
                 angf = AcadUtilsFunctions.AngleFromXaxis(p1f, p2f)
 
-                ' Marker rotation is the grid line's paper angle minus 90°. Symbols then follow
-                ' the viewport twist.
-                brot = angf - (90 * (Math.PI / 180))
+                ' Marker rotation is the grid line's paper angle plus 90°, the same as a horizontal
+                ' line's angle, so symbols and the north arrow follow the viewport twist.
+                brot = angf + (90 * (Math.PI / 180))
 
                 myLine = New Autodesk.AutoCAD.DatabaseServices.Line(p1f, p2f)
                 myLine.Layer = cGridLayer
@@ -306,7 +307,7 @@ Public Class clsViewPortCoordsFrame
 
                 angf = AcadUtilsFunctions.AngleFromXaxis(p1f, p2f)
                 ' brot keeps the angle of the last line handled. That is a horizontal line
-                ' whenever one exists, otherwise the last vertical one.
+                ' whenever one exists, otherwise the last vertical one turned by 90°.
                 brot = angf
 
 
@@ -617,15 +618,15 @@ Public Class clsViewPortCoordsFrame
 
     Private Function FormatUpperString(ByRef lvalue As Double) As String
         ' Thousands part as at least three digits. For example, 184300 gives "184".
-        Dim dvalue As Integer = Int(lvalue / 1000)
+        Dim dvalue As Integer = Int(Math.Round(lvalue) / 1000)
         Return dvalue.ToString("000")
     End Function
 
     Private Function FormatLowerString(ByRef lvalue As Double) As String
-        Dim dvalue As Integer = Int(lvalue / 1000)
+        Dim dvalue As Integer = Int(Math.Round(lvalue) / 1000)
         ' Remainder below the thousand. For example, 184300 gives 300, shown as "300", and 184050
         ' gives "050".
-        Dim rvalue As Integer = lvalue - (dvalue * 1000)
+        Dim rvalue As Integer = Math.Round(lvalue) - (dvalue * 1000)
         Return rvalue.ToString("000")
     End Function
 

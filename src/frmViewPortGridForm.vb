@@ -75,7 +75,7 @@ Friend Class frmViewPortGridForm
         ' work is committed below.
         acd.GetTransaction(AcadMinimalTrans, boolTrans)
 
-        Using AcadMinimalTrans
+        Using If(boolTrans, AcadMinimalTrans, Nothing)
 
             ' If the pick is cancelled or fails, nothing is drawn, but the commit check still
             ' runs.
@@ -84,6 +84,7 @@ Friend Class frmViewPortGridForm
                 oVp = TryCast(AcadMinimalTrans.GetObject( _
                         per.ObjectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead),  _
                                 Autodesk.AutoCAD.DatabaseServices.Viewport)
+                If oVp Is Nothing Then ed.WriteMessage(vbCrLf & "The selected object is not a viewport.")
 
                 Dim clsViewPortCoordsFrame_Renamed As New clsViewPortCoordsFrame
                 clsViewPortCoordsFrame_Renamed.oVp = oVp
