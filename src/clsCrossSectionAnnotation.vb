@@ -404,6 +404,10 @@ Partial Public Class clsCrossSectionAnnotation
 		End If
 
 		''right hand data
+		' The right side is walked from the lowest index up, so its limit starts 100 units left of
+		' the leftmost point.
+		oSecView.FindXYAtOffsetAndElevation(oBaseLine(0).dOff, dHigh, dCadx, dCady)
+		pt1 = New Point2d(dCadx, dCady)
 		Dim dLastAltText As Double = -999999.0
 		Dim dXlast As Double = pt1.X - 100
 		For ip = 0 To iPointsSoFar
@@ -758,6 +762,8 @@ Partial Public Class clsCrossSectionAnnotation
 
 		''right hand data
 		Dim dDist As Double = 0.0
+		oSecView.FindXYAtOffsetAndElevation(oBaseLine(0).dOff, dLow, dCadx, dCady)
+		pt1 = New Point2d(dCadx, dCady)
 		Dim dLastAltText As Double = -999999.0
 		Dim dXlast As Double = pt1.X - 100
 		For ip = 0 To iPointsSoFar

@@ -169,6 +169,13 @@ Public Class Issue8Tests
         c.Baselines.Add("BL", alId, profId).BaselineRegions.Add("R", asm, 0, 100)
     End Sub
 
+    ''' <summary>A link coded Top from a to b (offset, height below the baseline).</summary>
+    Private Shared Function TopLink(a As Point2d, b As Point2d) As Link
+        Dim l As New Link
+        l.Codes.Add("Top") : l.Points.Add(a) : l.Points.Add(b)
+        Return l
+    End Function
+
     ''' <summary>As the command: pick the views, type the scale, draw at scale/1000.</summary>
     Private Function Labels(ParamArray answers As String()) As Integer
         Answer(answers)
@@ -208,19 +215,32 @@ Public Class Issue8Tests
     <Fact>
     Public Sub CrossSectionLabels_GradesOver10PercentAsRatiosWithoutArrow()
         Site()
-        Dim slope = Function(a As Point2d, b As Point2d)
-                        Dim l As New Link
-                        l.Codes.Add("Top") : l.Points.Add(a) : l.Points.Add(b)
-                        Return l
-                    End Function
         ' Daylight 1 down over 2 on the left (50%) and 1 down over 0.5 on the right (200%).
-        MakeCorridor(slope(New Point2d(-5.5, -1.07), New Point2d(-3.5, -0.07)), slope(New Point2d(3.5, -0.07), New Point2d(4, -1.07)))
+        MakeCorridor(TopLink(New Point2d(-5.5, -1.07), New Point2d(-3.5, -0.07)), TopLink(New Point2d(3.5, -0.07), New Point2d(4, -1.07)))
         Dim v = View(50, 0)
         Assert.Equal(1, Labels(Handle(v), "100"))
         Dim s = TextsOf(v).Select(Function(t) t.TextString).ToList()
         Assert.Contains("1:2", s) : Assert.Contains("2:1", s)
         Assert.Equal(2, s.Where(Function(x) x = (2.0).ToString("0.00") & "%").Count())
         Assert.Equal(2, ModelSpace(Of BlockReference)().Count)
+    End Sub
+
+    <Fact>
+    Public Sub CrossSectionLabels_ElevationsStandAtTheirPoints_WideRightSideInAViewLeftOfTheOrigin()
+        Site()
+        ' Right of the lanes: a platform 100 wide at -1%, then a 1:2 daylight.
+        MakeCorridor(TopLink(New Point2d(3.5, -0.07), New Point2d(103.5, -1.07)), TopLink(New Point2d(103.5, -1.07), New Point2d(105.5, -2.07)))
+        Dim v = View(50, -300)
+        Assert.Equal(1, Labels(Handle(v), "200"))
+        Dim x0, y0 As Double
+        Sv(v).FindXYAtOffsetAndElevation(0, 0, x0, y0)
+        ' The upright elevation labels of a band, as offsets from the baseline in the view.
+        Dim offsets = Function(layer As String) ModelSpace(Of DBText)().Where(Function(t) t.Layer = layer AndAlso Math.Abs(t.Rotation - Math.PI / 2) < 0.000000001).Select(Function(t) Math.Round(t.AlignmentPoint.X - x0, 3)).OrderBy(Function(o) o).ToArray()
+        ' Points 2 to 3.5 apart and more: every top elevation stands at its own point.
+        Assert.Equal({-3.5, 0.0, 3.5, 103.5, 105.5}, offsets("SECANNOT-TOP"))
+        ' The datum runs from -4 to 4: its two elevations stay over it.
+        Assert.Equal(2, offsets("SECANNOT-DATUM").Length)
+        Assert.All(offsets("SECANNOT-DATUM"), Sub(o) Assert.InRange(o, -4.0, 4.0))
     End Sub
 
     <Fact>
