@@ -22,7 +22,7 @@ Public Class clsAlignmentJunctions
         Dim bClaimed As Boolean = False
         Try
             acd.GetTransaction(tm, bClaimed)
-            Using tm
+            Using If(bClaimed, tm, Nothing)
                 ' Open Model Space
                 Dim bt As BlockTable = tm.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
 
@@ -262,7 +262,7 @@ Public Class clsAlignmentJunctions
         Dim bClaimed As Boolean = False
         Try
             acd.GetTransaction(tm, bClaimed)
-            Using tm
+            Using If(bClaimed, tm, Nothing)
                 Const sStyleName As String = "Civil3dIL_simhebFont"
 
                 ' Open Text style table for write

@@ -55,7 +55,7 @@ Partial Public Class clsCrossSectionAnnotation
 		acd.GetTransaction(objTrans, bOriginaltrans)
 
 		''
-		Using objTrans
+		Using If(bOriginaltrans, objTrans, Nothing)
 
 			''modelspace
 			Dim btSt As ObjectId = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId

@@ -105,7 +105,7 @@ Friend Class frmCLElsv
         Dim bOwnTrans As Boolean = False
         acd.GetTransaction(tm, bOwnTrans)
 
-        Using tm
+        Using If(bOwnTrans, tm, Nothing)
 
             Try
 
@@ -155,7 +155,7 @@ Friend Class frmCLElsv
         Dim bOwnTrans As Boolean = False
         acd.GetTransaction(tm, bOwnTrans)
 
-	    Using tm
+	    Using If(bOwnTrans, tm, Nothing)
 
 	        Try
 

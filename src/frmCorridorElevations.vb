@@ -139,7 +139,7 @@ Friend Class frmCorridorElevations
                 bStartedTr = True
             End If
 
-            Using tr
+            Using If(bStartedTr, tr, Nothing)
                 Dim btPaperSpace As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btrPaperSpace As BlockTableRecord = tr.GetObject(btPaperSpace(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 

@@ -73,7 +73,7 @@ Public Class frmFastProfiles
         Dim tr As Transaction = Nothing
         Dim Started As Boolean = False
         acd.GetTransaction(tr, Started)
-        Using tr
+        Using If(Started, tr, Nothing)
             ' Alignments are processed in list order, so the first checked one sits at the picked
             ' point and later ones stack above it.
             For i As Integer = 0 To lstBox1.CheckedIndices.Count - 1

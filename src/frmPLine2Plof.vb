@@ -35,7 +35,7 @@ Friend Class frmPLine2Plof
             Dim tm As Transaction = Nothing
             Dim bCommit As Boolean = True
             acd.GetTransaction(tm, bCommit)
-            Using tm
+            Using If(bCommit, tm, Nothing)
                 Dim bt As BlockTable = tm.GetObject(Acad.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = tm.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     For Each id In oSelSet
