@@ -245,7 +245,9 @@ Public Class clsAlignmentJunctions
                 End If
             Next
         Catch ex As Autodesk.Civil.CivilException
+            Return 0
         Catch ex As ArgumentException
+            Return 0
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return 0
         End Try
@@ -295,8 +297,8 @@ Public Class clsAlignmentJunctions
     End Sub
 
     ''' <summary>
-    ''' Creates a text style named Civil3d_IL_HEB_Style and makes it the current style. It returns
-    ''' the current style id.
+    ''' Creates a text style named Civil3d_IL_HEB_Style, or takes the one already there, and makes it
+    ''' the current style. It returns the current style id.
     ''' </summary>
     Public Function HebFont() As ObjectId
 
@@ -308,6 +310,11 @@ Public Class clsAlignmentJunctions
         Using tr
             'get the textstyle table from the db
             Dim tst As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite, False)
+            If tst.Has("Civil3d_IL_HEB_Style") Then
+                db.Textstyle = tst("Civil3d_IL_HEB_Style")
+                tr.Commit()
+                Return db.Textstyle
+            End If
 
             'Create the new text style and set its properties
             Dim tsr As New TextStyleTableRecord
