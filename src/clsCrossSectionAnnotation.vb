@@ -1203,7 +1203,7 @@ Partial Public Class clsCrossSectionAnnotation
 
 
 		Catch ex As Exception
-
+			MsgBox(ex.Message)
 		End Try
 	End Sub
 End Class

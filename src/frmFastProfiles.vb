@@ -59,6 +59,7 @@ Public Class frmFastProfiles
 
         If SourceSurface Is Nothing Then
             MsgBox("Can't read " + ComboSurf.Text + " surface", 0, Me.Text)
+            Me.Show()
             Exit Sub
         End If
 

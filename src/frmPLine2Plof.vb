@@ -52,7 +52,7 @@ Friend Class frmPLine2Plof
                 If bCommit = True Then tm.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "3D Polylines to Profile")
         End Try
         Me.Close()
     End Sub
@@ -148,6 +148,7 @@ Friend Class frmPLine2Plof
             End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
     End Sub
 
