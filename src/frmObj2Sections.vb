@@ -465,7 +465,7 @@ Friend Class frmObj2Sections
 
             ' The surface name is passed even when a user elevation is chosen, so it still decides
             ' which sections produce points.
-            oPoint2Col = SectionOffsElev(tm, btr, oPoint3Colf, oSL, oAlignment, cb_SectionSurfaceName.SelectedItem.ToString)
+            oPoint2Col = SectionOffsElev(tm, btr, oPoint3Colf, oSL, oAlignment, cb_SectionSurfaceName.Text)
 
             For Each oPoint2f As ag.Point2d In oPoint2Col
                 If oPoint2f.X >= oPoint2df.X And oPoint2f.X <= oPoint2dEndf.X Then
@@ -566,6 +566,10 @@ Friend Class frmObj2Sections
                                         Dim oPoint3ColInside As New ag.Point3dCollection
                                         Dim oEnti As adb.Entity = TryCast(tm.GetObject(oid, adb.OpenMode.ForRead), adb.Entity)
                                         If oEnti.Layer = sLayer Then
+                                            ' A copy placed by the reference's transform, so it meets the sample line
+                                            ' in this drawing's coordinates.
+                                            oEnti = oEnti.Clone()
+                                            oEnti.TransformBy(oBRef.BlockTransform)
                                             oEnti.IntersectWith(oPline, adb.Intersect.OnBothOperands, oPlane, oPoint3ColInside, Nothing, Nothing)
                                             For Each oPoint3 As Object In oPoint3ColInside
                                                 oPoint3Col.Add(oPoint3)
@@ -609,6 +613,10 @@ Friend Class frmObj2Sections
                                 Dim oPoint3ColInside As New ag.Point3dCollection
                                 Dim oEnti As adb.Entity = TryCast(tm.GetObject(oid, adb.OpenMode.ForRead), adb.Entity)
                                 If oEnti.Layer = sLayer Then
+                                    ' A copy placed by the reference's transform, so it meets oPline
+                                    ' in this drawing's coordinates.
+                                    oEnti = oEnti.Clone()
+                                    oEnti.TransformBy(oBRef.BlockTransform)
                                     oEnti.IntersectWith(oPline, adb.Intersect.OnBothOperands, oPlane, oPoint3ColInside, Nothing, Nothing)
                                     For Each oPoint3 As Object In oPoint3ColInside
                                         oPoint3Col.Add(oPoint3)
@@ -625,8 +633,8 @@ Friend Class frmObj2Sections
         Return oPoint3Col
     End Function
     ''' <summary>
-    ''' Collects entities on sLayer from each loaded xref's model space, opened through tm, so they
-    ''' are usable only while tm is open. Returns an empty Collection when no INSERT is found.
+    ''' Collects copies of the entities on sLayer in each loaded xref's model space, each placed by its
+    ''' reference's transform. Returns an empty Collection when no INSERT is found.
     ''' </summary>
     Private Function SelectAllOnLayerXref(ByRef tm As adb.Transaction, ByRef btr As adb.BlockTableRecord,
                                        ByRef oPline As adb.Entity, ByRef sLayer As String) As Collection
@@ -653,6 +661,10 @@ Friend Class frmObj2Sections
                                     Dim oPoint3ColInside As New ag.Point3dCollection
                                     Dim oEnti As adb.Entity = TryCast(tm.GetObject(oid, adb.OpenMode.ForRead), adb.Entity)
                                     If oEnti.Layer = sLayer Then
+                                        ' A copy placed by the reference's transform, so it meets the alignment
+                                        ' in this drawing's coordinates.
+                                        oEnti = oEnti.Clone()
+                                        oEnti.TransformBy(oBRef.BlockTransform)
                                         oCol.Add(oEnti)
                                     End If
                                 Next
@@ -727,6 +739,8 @@ Friend Class frmObj2Sections
                                     For Each oid As adb.ObjectId In oBlTrec
                                         Dim oEnti As adb.Entity = TryCast(tm.GetObject(oid, adb.OpenMode.ForRead), adb.Entity)
                                         If oEnti.Layer = sLayer Then
+                                            oEnti = oEnti.Clone()
+                                            oEnti.TransformBy(oBRef.BlockTransform)
                                             oCol.Add(oEnti)
                                         End If
                                     Next
