@@ -59,6 +59,7 @@ Public Class frmFastProfiles
 
         If SourceSurface Is Nothing Then
             MsgBox("Can't read " + ComboSurf.Text + " surface", 0, Me.Text)
+            Me.Show()
             Exit Sub
         End If
 
@@ -73,7 +74,7 @@ Public Class frmFastProfiles
         Dim tr As Transaction = Nothing
         Dim Started As Boolean = False
         acd.GetTransaction(tr, Started)
-        Using tr
+        Using If(Started, tr, Nothing)
             ' Alignments are processed in list order, so the first checked one sits at the picked
             ' point and later ones stack above it.
             For i As Integer = 0 To lstBox1.CheckedIndices.Count - 1

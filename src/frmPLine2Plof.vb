@@ -35,7 +35,7 @@ Friend Class frmPLine2Plof
             Dim tm As Transaction = Nothing
             Dim bCommit As Boolean = True
             acd.GetTransaction(tm, bCommit)
-            Using tm
+            Using If(bCommit, tm, Nothing)
                 Dim bt As BlockTable = tm.GetObject(Acad.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = tm.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     For Each id In oSelSet
@@ -52,7 +52,7 @@ Friend Class frmPLine2Plof
                 If bCommit = True Then tm.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "3D Polylines to Profile")
         End Try
         Me.Close()
     End Sub
@@ -148,6 +148,7 @@ Friend Class frmPLine2Plof
             End If
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         End Try
     End Sub
 
