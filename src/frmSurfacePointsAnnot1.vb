@@ -114,7 +114,7 @@ Friend Class frmSurfacePointsAnnot1
         ' list on the first, so the two start on different entries.
         If comboDesign.Items.Count > 1 Then
             comboDesign.SelectedIndex = 1
-        Else
+        ElseIf comboDesign.Items.Count > 0 Then
             comboDesign.SelectedIndex = 0
         End If
         If comboDesign.Items.Count > 0 Then
@@ -135,21 +135,26 @@ Friend Class frmSurfacePointsAnnot1
         Dim myT As AutoCAD.DatabaseServices.Transaction = Nothing
         Dim bNeedCommit As Boolean = False
         GetTransaction(myT, bNeedCommit)
-        Using myT
+        Using If(bNeedCommit, myT, Nothing)
+            ' A name that opens no TIN surface (stale, or a grid surface) is reported like a read
+            ' error, and nothing is labelled.
             Try
-                sSurfNew = fOpenSurface(sSurfNewName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                sSurfNew = TryCast(fOpenSurface(sSurfNewName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.Civil.DatabaseServices.TinSurface)
+                If sSurfNew Is Nothing Then MsgBox("Can't read data from " & sSurfNewName & " surface", vbExclamation, "Missing Surface")
             Catch eSurf As Autodesk.Civil.CivilException
                 MsgBox("Can't read data from " & sSurfNewName & " surface" & vbCrLf & eSurf.Message, vbExclamation, "Missing Surface")
             Catch eSurf As Autodesk.AutoCAD.Runtime.Exception
                 MsgBox("Can't read data from " & sSurfNewName & " surface" & vbCrLf & eSurf.Message, vbExclamation, "Missing Surface")
             End Try
             Try
-                sSurfBase = fOpenSurface(sSurfBaseName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                sSurfBase = TryCast(fOpenSurface(sSurfBaseName, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.Civil.DatabaseServices.TinSurface)
+                If sSurfBase Is Nothing Then MsgBox("Can't read data from " & sSurfBaseName & " surface", vbExclamation, "Missing Surface")
             Catch eSurf As Autodesk.Civil.CivilException
                 MsgBox("Can't read data from " & sSurfBaseName & " surface" & vbCrLf & eSurf.Message, vbExclamation, "Missing Surface")
             Catch eSurf As Autodesk.AutoCAD.Runtime.Exception
                 MsgBox("Can't read data from " & sSurfBaseName & " surface" & vbCrLf & eSurf.Message, vbExclamation, "Missing Surface")
             End Try
+            If sSurfNew Is Nothing Or sSurfBase Is Nothing Then Exit Sub
             If Me.cb_UseAlingment.Checked = True Then
                 Try
                     Alig = fReadAlignment(Me.combo_Alingment.Text, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
@@ -226,21 +231,25 @@ Friend Class frmSurfacePointsAnnot1
                         If isAlignment = True Then
                             ' StationOffset gives the label's station and offset along the
                             ' alignment. PointLocation then returns the alignment bearing at that
-                            ' station and offset, which becomes the rotation.
-                            Alig.StationOffset(acPt3d.X, acPt3d.Y, X, Y)
-                            Alig.PointLocation(X, Y, 0.01, tempX, tempY, dTemp)
+                            ' station and offset, which becomes the rotation. A vertex beyond
+                            ' either end of the alignment throws; its label keeps rotation 0.
+                            Try
+                                Alig.StationOffset(acPt3d.X, acPt3d.Y, X, Y)
+                                Alig.PointLocation(X, Y, 0.01, tempX, tempY, dTemp)
 
-                            dTemp = AngleFromBearing(dTemp)
-                            ' dAng is reused here in degrees and overwrites the typed angle. The
-                            ' typed angle is only read in the Else branch, so with an alignment it
-                            ' has no effect.
-                            dAng = dTemp * 180 / Math.PI
-                            ' Keeps labels readable. A tangent pointing leftwards is turned half a
-                            ' turn, e.g. 135 degrees becomes 315 degrees, about 5.50 radians.
-                            If dAng > 90 And dAng < 270 Then
-                                dTemp = (dAng + 180) * Math.PI / 180
-                            End If
-                            acBlkRef.Rotation = dTemp
+                                dTemp = AngleFromBearing(dTemp)
+                                ' dAng is reused here in degrees and overwrites the typed angle. The
+                                ' typed angle is only read in the Else branch, so with an alignment it
+                                ' has no effect.
+                                dAng = dTemp * 180 / Math.PI
+                                ' Keeps labels readable. A tangent pointing leftwards is turned half a
+                                ' turn, e.g. 135 degrees becomes 315 degrees, about 5.50 radians.
+                                If dAng > 90 And dAng < 270 Then
+                                    dTemp = (dAng + 180) * Math.PI / 180
+                                End If
+                                acBlkRef.Rotation = dTemp
+                            Catch ex As Autodesk.Civil.PointNotOnEntityException
+                            End Try
                         Else
                             ' Rotation is in radians, so the angle from txtAng is used exactly as
                             ' StringToAngle returned it.

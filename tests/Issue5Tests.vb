@@ -171,6 +171,40 @@ Public Class Issue5Tests
         Assert.All(turned, Sub(b) Assert.Equal(Math.PI / 2, b.Rotation Mod (2 * Math.PI), 9))
     End Sub
 
+    <Fact>
+    Public Sub SurfacePointsAnnotation_OpensWithoutSurfaces_NamesThatOpenNoSurfaceAreReported()
+        Dim messages As New List(Of String)
+        Dim run = Sub(design As String, exist As String)
+                      ShowAndDo(New frmSurfacePointsAnnot1, Sub(f)
+                                                                Dim frm = DirectCast(f, frmSurfacePointsAnnot1)
+                                                                frm.comboDesign.Text = design : frm.comboEG.Text = exist
+                                                                messages.AddRange(WithDialogs(Sub() frm.Command1.PerformClick()))
+                                                            End Sub)
+                  End Sub
+        run("FG", "EG")
+        TinFrom("FG", New Point3dCollection({New Point3d(5, 5, 101), New Point3d(15, 5, 102), New Point3d(10, 15, 103)}))
+        run("FG", "OLD")
+        Assert.Equal({"Can't read data from FG surface", "Can't read data from EG surface", "Can't read data from OLD surface"}, messages)
+        Assert.Empty(ModelSpace(Of BlockReference)())
+    End Sub
+
+    <Fact>
+    Public Sub SurfacePointsAnnotation_VertexBeyondTheAlignmentIsLabelledUnturned()
+        Ground("EG")
+        TinFrom("FG", New Point3dCollection({New Point3d(5, 5, 101), New Point3d(15, 5, 102), New Point3d(10, 15, 103)}))
+        Dim axis = AddEntity(New Line(New Point3d(0, 0, 0), New Point3d(0, 10, 0)))
+        Alignment.Create(Civil, New PolylineOptions With {.PlineId = axis}, "North", ObjectId.Null, ObjectId.Null, ObjectId.Null, ObjectId.Null)
+        ShowAndDo(New frmSurfacePointsAnnot1, Sub(f)
+                                                  Dim frm = DirectCast(f, frmSurfacePointsAnnot1)
+                                                  frm.comboDesign.Text = "FG" : frm.comboEG.Text = "EG" : frm.txtLayer.Text = "L"
+                                                  frm.cb_UseAlingment.Checked = True : frm.combo_Alingment.Text = "North"
+                                                  frm.Command1.PerformClick()
+                                              End Sub)
+        ' (10, 15) lies beyond the alignment's end at (0, 10).
+        Dim turns = Labels("FG-L").OrderBy(Function(b) b.Position.Y).Select(Function(b) Math.Round(b.Rotation Mod (2 * Math.PI), 9))
+        Assert.Equal({Math.Round(Math.PI / 2, 9), Math.Round(Math.PI / 2, 9), 0.0}, turns)
+    End Sub
+
     ''' <summary>Points 1 above, 2 below and 3 outside the ground; a group holding them all.</summary>
     Private Sub ComparePoints()
         Ground("EG")
