@@ -42,7 +42,7 @@ Public Class frmPoints_LS_Offs
         Dim newTrans As Boolean = False
         acd.GetTransaction(tr, newTrans)
 
-        Using tr
+        Using If(newTrans, tr, Nothing)
             Dim alignment As Alignment = Nothing
 
             'read the selected alignment
@@ -79,8 +79,8 @@ Public Class frmPoints_LS_Offs
                             StationP = -999
                             OffsetP = -999
                             Try
-                                ' A point the alignment cannot place throws here. Only the AutoCAD
-                                ' runtime exception branch adds the point to the unused list.
+                                ' A point the alignment cannot place throws here and is added to the
+                                ' unused list.
                                 alignment.StationOffset(point.Location.X, point.Location.Y, 0.01, StationP, OffsetP)
                                 sortingList = New SortByLSOffs
                                 ' The sort key holds station then offset at four decimals. al.Sort
@@ -93,6 +93,7 @@ Public Class frmPoints_LS_Offs
                                 al.Add(sortingList)
 
                             Catch ex1 As CivilException
+                                ListViewUnused.Items.Add(point.PointNumber.ToString)
                             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                                 StationP = -999
                                 OffsetP = -999
@@ -198,64 +199,65 @@ Public Class frmPoints_LS_Offs
 
         If m_Dialog.ShowDialog() = DialogResult.OK Then
             ' OpenFile creates or overwrites the chosen file.
-            Dim streamReader As New System.IO.StreamWriter(m_Dialog.OpenFile())
+            Using streamReader As New System.IO.StreamWriter(m_Dialog.OpenFile())
 
-            Dim tr As Transaction = Nothing
-            Dim newTrans As Boolean = False
-            acd.GetTransaction(tr, newTrans)
+                Dim tr As Transaction = Nothing
+                Dim newTrans As Boolean = False
+                acd.GetTransaction(tr, newTrans)
 
-            Using tr
-                Dim alignment As Alignment = Nothing
+                Using If(newTrans, tr, Nothing)
+                    Dim alignment As Alignment = Nothing
 
-                'read the selected alignment
-                alignment = Civil3DApp.fReadAlignment(ComboAlignment.Text, OpenMode.ForRead)
-                If alignment IsNot Nothing Then
+                    'read the selected alignment
+                    alignment = Civil3DApp.fReadAlignment(ComboAlignment.Text, OpenMode.ForRead)
+                    If alignment IsNot Nothing Then
 
-                    Dim doc As Autodesk.Civil.ApplicationServices.CivilDocument
-                    doc = CivilApplication.ActiveDocument
+                        Dim doc As Autodesk.Civil.ApplicationServices.CivilDocument
+                        doc = CivilApplication.ActiveDocument
 
-                    For Each sorting As SortByLSOffs In al
-                        StationP = 0
-                        OffsetP = 0
-                        Dim id As ObjectId
-                        id = doc.CogoPoints.GetPointByPointNumber(sorting.ID)
+                        For Each sorting As SortByLSOffs In al
+                            StationP = 0
+                            OffsetP = 0
+                            Dim id As ObjectId
+                            id = doc.CogoPoints.GetPointByPointNumber(sorting.ID)
 
-                        Dim point As CogoPoint
-                        point = tr.GetObject(id, OpenMode.ForRead)
+                            Dim point As CogoPoint
+                            point = tr.GetObject(id, OpenMode.ForRead)
 
-                        StationP = 0
-                        OffsetP = 0
-                        Try
-                            alignment.StationOffset(point.Easting, point.Northing, StationP, OffsetP)
+                            StationP = 0
+                            OffsetP = 0
+                            Try
+                                alignment.StationOffset(point.Easting, point.Northing, StationP, OffsetP)
 
-                            If chkRegFormat.Checked = False Then
-                                line = ""
-                                ' In the comma-separated layout, station always has two decimals
-                                ' and offset three, whatever the precision box says.
-                                line = line + point.PointNumber.ToString & _
-                                    "," + point.Easting.ToString(precsision) + _
-                                    "," + point.Northing.ToString(precsision) + _
-                                    "," + point.Elevation.ToString(precsision) + _
-                                    "," + StationP.ToString("0.00") + _
-                                    "," + OffsetP.ToString("0.000")
-                                streamReader.WriteLine(line)
+                                If chkRegFormat.Checked = False Then
+                                    line = ""
+                                    ' In the comma-separated layout, station always has two decimals
+                                    ' and offset three, whatever the precision box says.
+                                    line = line + point.PointNumber.ToString & _
+                                        "," + point.Easting.ToString(precsision) + _
+                                        "," + point.Northing.ToString(precsision) + _
+                                        "," + point.Elevation.ToString(precsision) + _
+                                        "," + StationP.ToString("0.00") + _
+                                        "," + OffsetP.ToString("0.000")
+                                    streamReader.WriteLine(line)
 
-                            Else
-                                ' In the REG layout, the point number is padded to width 6, and
-                                ' each coordinate, station and offset field to width 10, using the
-                                ' chosen precision.
-                                line = "  " + fpstring(6, "0", point.PointNumber) + "  " + fpstring(10, precsision, point.Easting, point.Northing, point.Elevation, "", StationP, OffsetP)
-                                streamReader.WriteLine(line)
-                            End If
+                                Else
+                                    ' In the REG layout, the point number is padded to width 6, and
+                                    ' each coordinate, station and offset field to width 10, using the
+                                    ' chosen precision.
+                                    line = "  " + fpstring(6, "0", point.PointNumber) + "  " + fpstring(10, precsision, point.Easting, point.Northing, point.Elevation, "", StationP, OffsetP)
+                                    streamReader.WriteLine(line)
+                                End If
 
-                        Catch ex1 As CivilException
-                        Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                        End Try
-                    Next
-                End If
-                If newTrans Then tr.Abort()
+                            Catch ex1 As CivilException
+                            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                            End Try
+                        Next
+                    End If
+                    If newTrans Then tr.Abort()
+                End Using
+                streamReader.Close()
             End Using
-            streamReader.Close()
         End If
         ' The form closes after this handler even when the save dialog was cancelled.
         Close()

@@ -82,7 +82,7 @@ Public Class Issue6Tests
         AddPoint(New Point2d(10, -4), 8)
         Dim onArc = At(SArc, 6)
         AddPoint(onArc, 9)
-        AddPoint(New Point2d(-20, 0), 1)  ' before the start: placed nowhere
+        AddPoint(New Point2d(-20, 0), 1)  ' before the start: listed as unused
         AddGroupOfAll("ALL")
         Dim outFile = TempFile("report.txt")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
@@ -92,7 +92,7 @@ Public Class Issue6Tests
                                          For Each it As ListViewItem In w.ListView1.Items
                                              rows.Add(String.Join("|", it.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text)))
                                          Next
-                                         Assert.Equal(0, w.ListViewUnused.Items.Count)
+                                         Assert.Equal({"4"}, w.ListViewUnused.Items.Cast(Of ListViewItem).Select(Function(it) it.Text))
                                          w.cmdExport.PerformClick()
                                      End Sub)
         ' Station order 10, 50, 204.7 (as padded text 204.7 still comes last).
