@@ -33,10 +33,12 @@ Public Class frmPointsByAlignmentStaOffset
         pb1.Visible = True
         ' Repaints now, so the progress bar shows before the synchronous file load starts.
         Me.Refresh()
+        ' Cleared first, so a file that cannot be read leaves no earlier file's data behind.
+        oCSV = Nothing
         oCSV = New csvFile(Me.txtCSV.Text, pb1)
 
-        ' A file with no rows ends here, before the grid is rebuilt.
-        If oCSV.height <= 0 Then Exit Sub
+        ' A file with no rows, or one that could not be read, ends here, before the grid is rebuilt.
+        If oCSV Is Nothing OrElse oCSV.height <= 0 Then Exit Sub
         Dim nDT As DataTable = New DataTable
         nDT.Columns.Add("Distance")
         Dim n As Integer = 1
@@ -105,7 +107,7 @@ Public Class frmPointsByAlignmentStaOffset
         Dim oPoints As Autodesk.AutoCAD.Geometry.Point3dCollection = New Point3dCollection
         Dim oAngles As List(Of Double) = New List(Of Double)
         Dim r As Integer = 0
-        Using tr
+        Using If(bt, tr, Nothing)
             oali = Civil3DApp.fReadAlignment(Me.ComboAlignment.Text, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
             If oali IsNot Nothing Then
                 Dim dis, os, el As Double
@@ -124,12 +126,14 @@ Public Class frmPointsByAlignmentStaOffset
                         Try
                             os = CDbl(oCSV.cell(i, n))
                         Catch ex As ArgumentException
+                            os = -999
                         Catch ex As System.Exception
                             os = -999
                         End Try
                         Try
                             el = CDbl(oCSV.cell(i, n + 1))
                         Catch ex As ArgumentException
+                            el = -999
                         Catch ex As System.Exception
                             el = -999
                         End Try
@@ -137,11 +141,16 @@ Public Class frmPointsByAlignmentStaOffset
                         ' elevation all parsed.
                         If dis <> -999 And os <> -999 And el <> -999 Then
                             Dim x, y, ang As Double
-                            Call oali.PointLocation(dis, os, 0.01, x, y, ang)
-                            ' oPoints and oAngles grow together, so each index pairs a point with
-                            ' its rotation.
-                            oPoints.Add(New Autodesk.AutoCAD.Geometry.Point3d(x, y, el))
-                            oAngles.Add(AngleFromBearing(ang))
+                            ' A distance beyond either end of the alignment throws; that pair
+                            ' makes no point and the rest are still made.
+                            Try
+                                Call oali.PointLocation(dis, os, 0.01, x, y, ang)
+                                ' oPoints and oAngles grow together, so each index pairs a point with
+                                ' its rotation.
+                                oPoints.Add(New Autodesk.AutoCAD.Geometry.Point3d(x, y, el))
+                                oAngles.Add(AngleFromBearing(ang))
+                            Catch ex As Autodesk.Civil.PointNotOnEntityException
+                            End Try
                         End If
                     Next
                 Next

@@ -76,6 +76,20 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub PointsByAOE_RowBeyondTheAlignmentMakesNoPoint_OthersStillMade()
+        MakeAlignment("CL")
+        Dim csv = TempFile("aoe-beyond.csv", "10,5,100", "500,0,90", "30,-5,99")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        Assert.Equal("2 Points was created", Messages.Last())
+        Dim pts = ModelSpace(Of CogoPoint)().OrderBy(Function(p) p.PointNumber).Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(10.0, -5.0, 100.0), (30.0, 5.0, 99.0)}, pts)
+    End Sub
+
+    <Fact>
     Public Sub ReportPointsByAlignment_ListsSortedByStationAndExports()
         MakeAlignment("CL")
         AddPoint(New Point2d(50, 3), 7)
