@@ -29,7 +29,7 @@ Public Class frmRotatePointsByObjects
             Dim tm As Transaction = Nothing
             Dim ltransact As Boolean = False
             acd.GetTransaction(tm, ltransact)
-            Using tm
+            Using If(ltransact, tm, Nothing)
                 Dim oDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim oPointGroupId As ObjectId = ObjectId.Null
                 oPointGroupId = oDoc.PointGroups(sToPointGroup)
@@ -42,7 +42,7 @@ Public Class frmRotatePointsByObjects
                             ' which overflows the UInteger loop bound.
                             For kk As UInteger = 0 To PointNumbers.Count - 1
                                 Dim CogoPointId As ObjectId = oDoc.CogoPoints.GetPointByPointNumber(PointNumbers(kk))
-                                Dim CogoPoint As CogoPoint = tm.GetObject(CogoPointId, OpenMode.ForRead)
+                                Dim CogoPoint As CogoPoint = tm.GetObject(CogoPointId, OpenMode.ForWrite)
                                 ' Extents are flattened to Z 0 so the crossing window is a plan
                                 ' box around the marker and label.
                                 Dim extMin As Point3d = CogoPoint.GeometricExtents.MinPoint

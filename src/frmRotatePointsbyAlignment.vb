@@ -39,7 +39,7 @@ Public Class frmRotatePointsbyAlignment
             Dim tm As Transaction = Nothing
             Dim ltransact As Boolean = False
             acd.GetTransaction(tm, ltransact)
-            Using tm
+            Using If(ltransact, tm, Nothing)
                 Dim oDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim oPointGroupId As ObjectId = ObjectId.Null
                 oPointGroupId = oDoc.PointGroups(sToPointGroup)
@@ -60,7 +60,7 @@ Public Class frmRotatePointsbyAlignment
                                     ' point keeps its rotation and the rest are still rotated.
                                     Try
                                         Dim objCogoId As ObjectId = oDoc.CogoPoints.GetPointByPointNumber(PointNumbers(kk))
-                                        Dim objCogo As CogoPoint = tm.GetObject(objCogoId, OpenMode.ForRead)
+                                        Dim objCogo As CogoPoint = tm.GetObject(objCogoId, OpenMode.ForWrite)
                                         sAlign.StationOffset(objCogo.Easting, objCogo.Northing, dS, [dO])
                                         ' Evaluating the point's own station and offset returns
                                         ' the alignment direction there in sAng, as a bearing.
