@@ -30,7 +30,7 @@ Friend Class frmConvertAxis
 				Err.Clear()
 			End If
 		Catch ex As System.Exception
-			
+			MsgBox(ex.Message, vbExclamation + vbOKOnly, Me.Text)
 		End Try
 	End Sub
 	
@@ -100,7 +100,7 @@ Friend Class frmConvertAxis
 			acd.GetTransaction(azt, Direct)
 			Dim ss As Integer = 1
 			
-			Using azt
+			Using If(Direct, azt, Nothing)
 				
 				Dim acBlkTbl As Autodesk.AutoCAD.DatabaseServices.BlockTable
 				acBlkTbl = azt.GetObject(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
