@@ -50,7 +50,7 @@ Public Class frmPointAndSurfaceElevation
             Dim oTrans As Transaction = Nothing
             Dim isTopTrans As Boolean = False
             acd.GetTransaction(oTrans, isTopTrans) 'Start the transaction
-            Using oTrans
+            Using If(isTopTrans, oTrans, Nothing)
                 Dim oPointsGroup As PointGroup = Civil3DApp.ReadPointsGroup(comboPointGroups.Text, OpenMode.ForRead)
                 Dim oAlign As Autodesk.Civil.DatabaseServices.Alignment = Civil3DApp.fReadAlignment(Me.ComboAlign.Text, OpenMode.ForRead)
                 Dim oSurf As Autodesk.Civil.DatabaseServices.Surface = Civil3DApp.fOpenSurface(comboSurf.Text, OpenMode.ForRead)
@@ -58,6 +58,8 @@ Public Class frmPointAndSurfaceElevation
                 oSurfName = If(oSurf Is Nothing, "", oSurf.Name)
                 oAliName = If(oAlign Is Nothing, "", oAlign.Name)
                 dTable = New System.Data.DataTable
+                ' Counted afresh, so an empty group leaves nothing to export.
+                lRows = 0
                 ' Number, Station and Difference are typed columns, so the grid sorts them
                 ' numerically; the untyped columns hold text.
                 Dim oTypeInt32 = Type.GetType("System.Int32")
