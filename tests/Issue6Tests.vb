@@ -76,13 +76,27 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub PointsByAOE_RowBeyondTheAlignmentMakesNoPoint_OthersStillMade()
+        MakeAlignment("CL")
+        Dim csv = TempFile("aoe-beyond.csv", "10,5,100", "500,0,90", "30,-5,99")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        Assert.Equal("2 Points was created", Messages.Last())
+        Dim pts = ModelSpace(Of CogoPoint)().OrderBy(Function(p) p.PointNumber).Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(10.0, -5.0, 100.0), (30.0, 5.0, 99.0)}, pts)
+    End Sub
+
+    <Fact>
     Public Sub ReportPointsByAlignment_ListsSortedByStationAndExports()
         MakeAlignment("CL")
         AddPoint(New Point2d(50, 3), 7)
         AddPoint(New Point2d(10, -4), 8)
         Dim onArc = At(SArc, 6)
         AddPoint(onArc, 9)
-        AddPoint(New Point2d(-20, 0), 1)  ' before the start: placed nowhere
+        AddPoint(New Point2d(-20, 0), 1)  ' before the start: listed as unused
         AddGroupOfAll("ALL")
         Dim outFile = TempFile("report.txt")
         File.Delete(outFile) : FileNames.Enqueue(outFile)
@@ -92,7 +106,7 @@ Public Class Issue6Tests
                                          For Each it As ListViewItem In w.ListView1.Items
                                              rows.Add(String.Join("|", it.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text)))
                                          Next
-                                         Assert.Equal(0, w.ListViewUnused.Items.Count)
+                                         Assert.Equal({"4"}, w.ListViewUnused.Items.Cast(Of ListViewItem).Select(Function(it) it.Text))
                                          w.cmdExport.PerformClick()
                                      End Sub)
         ' Station order 10, 50, 204.7 (as padded text 204.7 still comes last).
