@@ -94,7 +94,7 @@ Public Class csvFile
             theCharNum = Asc(theChar)
             Select Case theChar
                 Case """"c
-                    If destination = "" Then
+                    If destination = "" And inQuotes = False Then
                         inQuotes = True
                     ElseIf inQuotes = True Then
                         If theCharAndNext = """""" Then
@@ -158,13 +158,15 @@ Public Class csvFile
                 End If
             End If
         Next
+        ' A last line without a line break ends its row here.
+        If currentColumn > maxColl Then maxColl = currentColumn
         For rows = 0 To _rows.Count - 1
             Do Until _rows(rows).Count >= maxColl
                 _rows(rows).Add("")
             Loop
         Next
         Dim removeColumn As Boolean = True
-        Do While removeColumn = True
+        Do While removeColumn = True And maxColl > 0
             For rows = 0 To _rows.Count - 1
                 If _rows(rows)(maxColl - 1) = "" Then
                     removeColumn = True
@@ -175,12 +177,14 @@ Public Class csvFile
             Next
             If removeColumn = True Then
                 maxColl = maxColl - 1
-                _rows(0).RemoveAt(maxColl)
+                For rows = 0 To _rows.Count - 1
+                    _rows(rows).RemoveAt(maxColl)
+                Next
             End If
         Loop
         ' remove empty rows from bottom of file
         Dim removeRow As Boolean = True
-        Do While removeRow = True
+        Do While removeRow = True And maxColl > 0
             For cols = 0 To maxColl - 1
                 If _rows(_rows.Count - 1)(cols) = "" Then
                     removeRow = True
@@ -378,8 +382,8 @@ Public Class csvFile
     End Property
 
     Public Function RowArray(iInd As Integer) As Object()
-        While _rows(iInd).Count > ListWidth
-            _rows(iInd).RemoveAt(ListWidth)
+        While _rows(iInd).Count > width
+            _rows(iInd).RemoveAt(width)
         End While
         Return _rows(iInd).ToArray
     End Function

@@ -76,6 +76,36 @@ Public Class Issue6Tests
     End Sub
 
     <Fact>
+    Public Sub PointsByAOE_EmptyFileOrLastLineWithoutNewline_ReadAsWritten()
+        MakeAlignment("CL")
+        Dim good = TempFile("aoe-good.csv", "10,5,100"), empty = TempFile("aoe-empty.csv"), oneLine = TempFile("aoe-oneline.csv")
+        File.WriteAllText(oneLine, "20,-5,99")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(good) : w.cmdBrowse.PerformClick()
+                                                     ' The empty file takes the earlier one's place, so OK makes nothing.
+                                                     FileNames.Enqueue(empty) : w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                     FileNames.Enqueue(oneLine) : w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        Dim pts = ModelSpace(Of CogoPoint)().Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(20.0, 5.0, 99.0)}, pts)
+    End Sub
+
+    <Fact>
+    Public Sub PointsByAOE_QuotedEmptyFieldsEndTheirField()
+        MakeAlignment("CL")
+        Dim csv = TempFile("aoe-quoted.csv", """10"","""","""",""-5"",""99""", """30"",""-5"",""98""")
+        ShowAndAnswer(New frmPointsByAlignmentStaOffset, Sub(w)
+                                                     FileNames.Enqueue(csv)
+                                                     w.cmdBrowse.PerformClick()
+                                                     w.cmdOK.PerformClick()
+                                                 End Sub)
+        Dim pts = ModelSpace(Of CogoPoint)().OrderBy(Function(p) p.PointNumber).Select(Function(p) (Math.Round(p.Easting, 6), Math.Round(p.Northing, 6), p.Elevation))
+        Assert.Equal({(10.0, 5.0, 99.0), (30.0, 5.0, 98.0)}, pts)
+    End Sub
+
+    <Fact>
     Public Sub ReportPointsByAlignment_ListsSortedByStationAndExports()
         MakeAlignment("CL")
         AddPoint(New Point2d(50, 3), 7)
