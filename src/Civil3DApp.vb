@@ -284,6 +284,7 @@ Public Class Civil3DApp
                     Using acBlkTblRec As BlockTableRecord = CType(acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
                         Dim acSurface As Autodesk.Civil.DatabaseServices.Surface = fOpenSurface(SurfName, OpenMode.ForWrite)
+                        If acSurface Is Nothing Then MsgBox("Surface " & SurfName & " not found") : Exit Sub
 
                         ' The backup is a clone named with a "(bak)" suffix and appended to model
                         ' space. A failure here is swallowed and does not stop the boundary
@@ -353,7 +354,7 @@ Public Class Civil3DApp
                             End If
 
                             ' midOrdinatedistance
-                            acSurface.BoundariesDefinition.AddBoundaries(oobColl, 0.01, itype, True)
+                            acSurface.BoundariesDefinition.AddBoundaries(oobColl, dMidOrd, itype, True)
                             acSurface.Rebuild()
                             acSurface.Dispose()
 

@@ -102,6 +102,18 @@ Public Class Issue5Tests
         Assert.Equal(0, s.BoundariesDefinition.Count)
     End Sub
 
+    <Fact>
+    Public Sub SurfaceBou_UnknownSurfaceNameIsReported()
+        Dim s = Ground("EG")
+        Answer(Handle(Square(5, 5, 15, 15)))
+        Dim msgs = ShowAndAnswer(New frmSurfaceBou, Sub(f)
+                                                       f.comboGround.Text = "EG2"
+                                                       f.Command1.PerformClick()
+                                                   End Sub)
+        Assert.Equal({"Surface EG2 not found"}, msgs)
+        Assert.Equal(0, s.BoundariesDefinition.Count)
+    End Sub
+
     Private Function Labels(layer As String) As List(Of BlockReference)
         Return ModelSpace(Of BlockReference)().Where(Function(b) b.Layer = layer).ToList()
     End Function
