@@ -41,7 +41,7 @@ Module AcadUtilsFunctions
             oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
             bNewTrans = True
         End If
-        Using (oTrans)
+        Using If(bNewTrans, oTrans, Nothing)
             Dim appTbl As RegAppTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.RegAppTableId, OpenMode.ForRead)
             If (Not appTbl.Has(cname)) Then
                 appTbl.UpgradeOpen()
@@ -130,7 +130,7 @@ Module AcadUtilsFunctions
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim sLayerNameReff As String = "0"
                 Dim oProf As Entity = oTrans.GetObject(oId, OpenMode.ForRead)
                 If oProf IsNot Nothing Then
@@ -177,7 +177,7 @@ Module AcadUtilsFunctions
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim LyrTbl As LayerTable
                 LyrTbl = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.LayerTableId, OpenMode.ForRead)
                 Dim cLayerName As String = sName
@@ -220,7 +220,7 @@ Module AcadUtilsFunctions
                 bNewTrans = True
             End If
 
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim nLayer As ObjectId
                 nLayer = Application.DocumentManager.MdiActiveDocument.Database.Clayer
                 cLayerName = CType(oTrans.GetObject(nLayer, OpenMode.ForRead), LayerTableRecord).Name
@@ -256,7 +256,7 @@ Module AcadUtilsFunctions
                 bNewTrans = True
             End If
 
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim pTextStyleTbl As TextStyleTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.TextStyleTableId, OpenMode.ForRead)
                 If pTextStyleTbl.Has(sName) Then
                     nId = pTextStyleTbl(sName)
@@ -287,7 +287,7 @@ Module AcadUtilsFunctions
                 bNewTrans = True
             End If
             Dim oWz As New wildcard(Filter, RegexOptions.IgnoreCase)
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim mLyrTbl As LayerTable
                 mLyrTbl = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.LayerTableId, OpenMode.ForRead)
                 For Each oObjId As ObjectId In mLyrTbl
@@ -329,7 +329,7 @@ Module AcadUtilsFunctions
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 ' Profiles from every alignment are listed by name only, so profiles sharing a
                 ' name on different alignments appear more than once.
                 For Each idA As ObjectId In CivilApplication.ActiveDocument.GetAlignmentIds
@@ -360,7 +360,7 @@ Module AcadUtilsFunctions
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 ' Objects that are not Civil 3D surfaces are skipped through TryCast.
                 For Each idS As ObjectId In CivilApplication.ActiveDocument.GetSurfaceIds
                     Dim oSurface As Autodesk.Civil.DatabaseServices.Surface = TryCast(oTrans.GetObject(idS, OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Surface)
@@ -396,7 +396,7 @@ Module AcadUtilsFunctions
                 bNewTrans = True
             End If
             Dim oWz As New wildcard(Filter, RegexOptions.IgnoreCase)
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim mLyrTbl As LayerTable
                 mLyrTbl = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.LayerTableId, OpenMode.ForRead)
                 For Each oObjId As ObjectId In mLyrTbl
@@ -429,7 +429,7 @@ Module AcadUtilsFunctions
                 bNewTrans = True
             End If
             Dim oWz As New wildcard(Filter, RegexOptions.IgnoreCase)
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim mBlkTbl As BlockTable
                 mBlkTbl = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 For Each oObjId As ObjectId In mBlkTbl
@@ -626,7 +626,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim bCandel As Boolean = False
             Try
                 acd.GetTransaction(tr, bCandel)
-                Using (tr)
+                Using If(bCandel, tr, Nothing)
                     For Each oId As ObjectId In ids
                         Dim ent As Entity = tr.GetObject(oId, OpenMode.ForWrite, True)
                         ent.Erase(True)
@@ -649,7 +649,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
         Dim bCandel As Boolean = False
         Try
             acd.GetTransaction(tr, bCandel)
-            Using (tr)
+            Using If(bCandel, tr, Nothing)
                 Dim cTextStyleName As String = "Civil3dIL_simhebFont"
                 Dim mTextStyleTbl As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite, False)
                 ' An existing style of this name is left unchanged.
@@ -719,12 +719,13 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                     ent.Erase(True)
                 End If
             Else
-                Dim oTrans As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
-                ent = oTrans.GetObject(oId, OpenMode.ForWrite)
-                If ent IsNot Nothing Then
-                    ent.Erase(True)
-                End If
-                oTrans.Commit()
+                Using oTrans As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+                    ent = oTrans.GetObject(oId, OpenMode.ForWrite)
+                    If ent IsNot Nothing Then
+                        ent.Erase(True)
+                    End If
+                    oTrans.Commit()
+                End Using
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
@@ -740,7 +741,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim mLyrTbl As LayerTable
                 mLyrTbl = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.LayerTableId, OpenMode.ForRead)
                 For Each oObjId As ObjectId In mLyrTbl
@@ -770,7 +771,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim bt As BlockTable
                 bt = oTrans.GetObject(db.BlockTableId, OpenMode.ForRead)
                 Dim btr As BlockTableRecord
@@ -891,7 +892,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                 oTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (oTrans)
+            Using If(bNewTrans, oTrans, Nothing)
                 Dim bt As BlockTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 ' A full path never matches a block name, so a path always goes on to be read from
                 ' file.
@@ -957,7 +958,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
             tr = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
             bNewTrans = True
         End If
-        Using (tr)
+        Using If(bNewTrans, tr, Nothing)
             'Open BlockTable for read  
             Try
                 Dim bt As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
@@ -1012,7 +1013,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
             tr = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
             bNewTrans = True
         End If
-        Using (tr)
+        Using If(bNewTrans, tr, Nothing)
             'Open BlockTable for read  
             Dim bt As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
             'Open BlockTableRecord for write           
@@ -1065,7 +1066,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
                 tr = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
                 bNewTrans = True
             End If
-            Using (tr)
+            Using If(bNewTrans, tr, Nothing)
 
                 'Open BlockTable for read  
                 Dim bt As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
@@ -1141,7 +1142,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
         Dim bCandel As Boolean = False
         acd.GetTransaction(oTrans, bCandel)
         Try
-            Using oTrans
+            Using If(bCandel, oTrans, Nothing)
 
                 Dim bt As BlockTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = oTrans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)

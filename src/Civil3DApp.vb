@@ -43,7 +43,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -146,7 +146,7 @@ Public Class Civil3DApp
 
         Try
 
-            Using acTrans
+            Using If(Is_Outer_Trans, acTrans, Nothing)
 
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = DirectCast(acTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, _
@@ -274,7 +274,7 @@ Public Class Civil3DApp
 
                 End If
 
-                Using acTrans
+                Using If(Is_Outer_Trans, acTrans, Nothing)
 
                     Dim acBlkTbl As BlockTable
                     acBlkTbl = DirectCast(acTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId,
@@ -398,7 +398,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 For n As Integer = 0 To acCivDoc.GetAlignmentIds.Count - 1 Step 1
@@ -452,7 +452,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 For n As Integer = 0 To oAli.GetProfileIds.Count - 1 Step 1
 
@@ -507,7 +507,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
 
                 ' At this point the transaction started above is already the top transaction.
@@ -568,7 +568,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -622,7 +622,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -668,7 +668,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 For n As Integer = 0 To acCivDoc.GetAlignmentIds.Count - 1 Step 1
@@ -708,7 +708,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -758,7 +758,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -811,7 +811,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -868,7 +868,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -985,7 +985,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As CorridorCollection = acCivDoc.CorridorCollection
@@ -1030,7 +1030,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = acCivDoc.SubassemblyCollection
                 If (objids IsNot Nothing) Then
@@ -1098,7 +1098,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = acCivDoc.SubassemblyCollection
                 If (objids IsNot Nothing) Then
@@ -1166,7 +1166,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = Nothing
                 objids = acCivDoc.SubassemblyCollection
@@ -1245,7 +1245,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
         End If
 
         Try
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For Each point As Point3d In Points
@@ -1287,7 +1287,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
         End If
 
         Try
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For n As Integer = 0 To Points.Count - 1 Step 1
                     Dim point As Point3d = Points(n)
@@ -1336,7 +1336,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 CurTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 IsOuterTransaction = True
             End If
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 pgId = CivilApplication.ActiveDocument.PointGroups.Item(Name)
 
                 If pgId <> ObjectId.Null Then
@@ -1376,7 +1376,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For Each oid As ObjectId In acCivDoc.Styles.MarkerStyles
 
@@ -1419,7 +1419,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -1464,7 +1464,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 

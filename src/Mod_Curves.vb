@@ -57,7 +57,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim ent As Entity = trans.GetObject(oId, OpenMode.ForWrite)
                 If TypeOf ent Is Circle Then
                     Curve2LineSegments = Curve2LineSegments(DirectCast(ent, Circle), dMid)
@@ -101,7 +101,7 @@ Module Mod_Curves
                 blTop = True
             End If
 
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim id_v As ObjectId
                 Dim vert As PolylineVertex3d = Nothing
                 Dim pos As Point3d
@@ -145,7 +145,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim iMaxseg As Integer = Ent.NumberOfVertices - 1
                 For i As Integer = 1 To iMaxseg
                     Dim pt As Point3d = Ent.GetPoint3dAt(i - 1)
@@ -246,7 +246,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 ' The Polyline exists only in memory and is never added to the database. Passing
                 ' False leaves the ObjectId with Ent_old.
                 Dim Ent As New Polyline
@@ -271,7 +271,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim spt As Point3d = Ent.StartPoint
                 Dim ept As Point3d = Ent.EndPoint
                 Dim dStart As Double = 0
@@ -313,7 +313,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim Rad As Double = Ent.Radius
                 ' The step is the arc length whose chord deviates from the circle by dMid.
                 Dim dSeg As Double = Acos((Rad - dMid) / Rad) * 2 * Rad
@@ -345,7 +345,7 @@ Module Mod_Curves
                 trans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 blTop = True
             End If
-            Using trans
+            Using If(blTop, trans, Nothing)
                 Dim dEnd As Double = Ent.GetDistanceAtParameter(Ent.EndParam)
                 Dim pt_cur As Point3d = New Point3d
                 GetCurveLines.Add(Ent.StartPoint)
