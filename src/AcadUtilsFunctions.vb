@@ -333,8 +333,8 @@ Module AcadUtilsFunctions
                 ' Profiles from every alignment are listed by name only, so profiles sharing a
                 ' name on different alignments appear more than once.
                 For Each idA As ObjectId In CivilApplication.ActiveDocument.GetAlignmentIds
-                    For Each idProf As ObjectId In TryCast(oTrans.GetObject(idA, OpenMode.ForWrite), Alignment).GetProfileIds
-                        Dim cName As String = TryCast(oTrans.GetObject(idProf, OpenMode.ForWrite), Profile).Name
+                    For Each idProf As ObjectId In TryCast(oTrans.GetObject(idA, OpenMode.ForRead), Alignment).GetProfileIds
+                        Dim cName As String = TryCast(oTrans.GetObject(idProf, OpenMode.ForRead), Profile).Name
                         Combo.Items.Add(cName)
                     Next
                 Next
@@ -363,7 +363,7 @@ Module AcadUtilsFunctions
             Using If(bNewTrans, oTrans, Nothing)
                 ' Objects that are not Civil 3D surfaces are skipped through TryCast.
                 For Each idS As ObjectId In CivilApplication.ActiveDocument.GetSurfaceIds
-                    Dim oSurface As Autodesk.Civil.DatabaseServices.Surface = TryCast(oTrans.GetObject(idS, OpenMode.ForWrite), Autodesk.Civil.DatabaseServices.Surface)
+                    Dim oSurface As Autodesk.Civil.DatabaseServices.Surface = TryCast(oTrans.GetObject(idS, OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Surface)
                     If oSurface IsNot Nothing Then
                         Dim cName As String = oSurface.Name
                         Combo.Items.Add(cName)

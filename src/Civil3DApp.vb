@@ -992,7 +992,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 For n As Integer = 0 To objids.Count - 1 Step 1
                     objId = objids.Item(n)
                     If objId <> ObjectId.Null Then
-                        Dim acCorr As Corridor = TryCast(objId.GetObject(OpenMode.ForWrite), Corridor)
+                        Dim acCorr As Corridor = TryCast(objId.GetObject(OpenMode.ForRead), Corridor)
                         If Not acCorr Is Nothing Then combo.Items.Add(acCorr.Name)
                     End If
                 Next
@@ -1038,7 +1038,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     For Each objId In objids
 
                         If (objId <> ObjectId.Null) Then
-                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForWrite), Subassembly)
+                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForRead), Subassembly)
                             Dim lcol As LinkCollection = acPart.Links
                             For Each alink As Link In lcol
                                 'check codes
@@ -1106,7 +1106,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     For Each objId In objids
 
                         If (objId <> ObjectId.Null) Then
-                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForWrite), Subassembly)
+                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForRead), Subassembly)
                             Dim lcol As LinkCollection = acPart.Links
                             For Each alink As Link In lcol
                                 'check codes
@@ -1176,7 +1176,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
 
                         If (objId <> ObjectId.Null) Then
 
-                            Dim acPart As Subassembly = CurTrans.GetObject(objId, OpenMode.ForWrite)
+                            Dim acPart As Subassembly = CurTrans.GetObject(objId, OpenMode.ForRead)
                             Dim sname As String = acPart.Name
 
                             If Not bFull Then

@@ -58,7 +58,7 @@ Module Mod_Curves
                 blTop = True
             End If
             Using If(blTop, trans, Nothing)
-                Dim ent As Entity = trans.GetObject(oId, OpenMode.ForWrite)
+                Dim ent As Entity = trans.GetObject(oId, OpenMode.ForRead)
                 If TypeOf ent Is Circle Then
                     Curve2LineSegments = Curve2LineSegments(DirectCast(ent, Circle), dMid)
                 ElseIf TypeOf ent Is Arc Then
