@@ -759,6 +759,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
 
     End Function
     Public Function CreateSelectionSetXref(ByVal cMessage As String, Optional ByVal ObjName As String = "*", Optional ByVal ClayName As String = "*") As ObjectId()
+        Dim oRes As ObjectId() = Nothing
         Try
             Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -797,8 +798,9 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                                 ' CreateSelectionSet catches System.Exception itself, so the
                                 ' restoring line is always reached.
                                 HostApplicationServices.WorkingDatabase = extDb
-                                CreateSelectionSet(cMessage, ObjName, ClayName)
+                                Dim ids As ObjectId() = CreateSelectionSet(cMessage, ObjName, ClayName)
                                 HostApplicationServices.WorkingDatabase = db
+                                If ids IsNot Nothing Then oRes = If(oRes, New ObjectId() {}).Concat(ids).ToArray()
 
                             End If
                         End If
@@ -810,7 +812,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
-        Return Nothing
+        Return oRes
 
     End Function
 
