@@ -1,7 +1,7 @@
 Module Mod_formatted_string
     ''' <summary>
     ''' Pads each argument into a column sade characters wide, right-aligned when sade is positive.
-    ''' Strings are first cut to sade characters and non-strings are formatted with diuk. Example:
+    ''' Strings are first cut to the column's width and non-strings are formatted with diuk. Example:
     ''' sade 8, diuk "0.00" and 3.14159 give "    3.14".
     ''' </summary>
     Function fpstring(ByVal sade As Integer, ByVal diuk As String, ParamArray prtarg() As Object) As String
@@ -13,7 +13,7 @@ Module Mod_formatted_string
         For Each ls In prtarg
             If TypeOf ls Is String Then
                 s = CType(ls, String)
-                s = Mid(s, 1, sade)
+                s = Mid(s, 1, Math.Abs(sade))
                 fpstring = fpstring & String.Format(sh, s)
             Else
                 fpstring = fpstring & String.Format(sh, Format(ls, diuk))
