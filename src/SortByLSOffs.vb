@@ -18,7 +18,7 @@ Public Class SortByLSOffs
         ' This is a text comparison, not a numeric one, so "10+00" sorts before "9+00".
         Dim result = Me.LSOffs.CompareTo(otherObj.LSOffs)
         If (result = 0) Then
-            result = Me.LSOffs.CompareTo(otherObj.LSOffs)
+            result = Me.ID.CompareTo(otherObj.ID)
         End If
         Return result
     End Function
