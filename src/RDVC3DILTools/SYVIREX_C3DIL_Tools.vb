@@ -631,7 +631,7 @@ lSK1:
     ''' With the Session flag the command runs in the application context, where AutoCAD does not
     ''' lock the document automatically. Writes made by the annotation code must lock it themselves.
     ''' </summary>
-    <CommandMethod("SYVIREX_CrossSectionLabels", Autodesk.AutoCAD.Runtime.CommandFlags.Session)>
+    <CommandMethod("SYVIREX_CrossSectionLabels", Autodesk.AutoCAD.Runtime.CommandFlags.Session Or Autodesk.AutoCAD.Runtime.CommandFlags.UsePickSet)>
     Public Sub CrossSectionLabels()
         Try
             If DEB = 0 Then
