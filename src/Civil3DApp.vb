@@ -43,7 +43,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -146,7 +146,7 @@ Public Class Civil3DApp
 
         Try
 
-            Using acTrans
+            Using If(Is_Outer_Trans, acTrans, Nothing)
 
                 Dim acBlkTbl As BlockTable
                 acBlkTbl = DirectCast(acTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, _
@@ -274,7 +274,7 @@ Public Class Civil3DApp
 
                 End If
 
-                Using acTrans
+                Using If(Is_Outer_Trans, acTrans, Nothing)
 
                     Dim acBlkTbl As BlockTable
                     acBlkTbl = DirectCast(acTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId,
@@ -284,6 +284,7 @@ Public Class Civil3DApp
                     Using acBlkTblRec As BlockTableRecord = CType(acTrans.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
                         Dim acSurface As Autodesk.Civil.DatabaseServices.Surface = fOpenSurface(SurfName, OpenMode.ForWrite)
+                        If acSurface Is Nothing Then MsgBox("Surface " & SurfName & " not found") : Exit Sub
 
                         ' The backup is a clone named with a "(bak)" suffix and appended to model
                         ' space. A failure here is swallowed and does not stop the boundary
@@ -353,7 +354,7 @@ Public Class Civil3DApp
                             End If
 
                             ' midOrdinatedistance
-                            acSurface.BoundariesDefinition.AddBoundaries(oobColl, 0.01, itype, True)
+                            acSurface.BoundariesDefinition.AddBoundaries(oobColl, dMidOrd, itype, True)
                             acSurface.Rebuild()
                             acSurface.Dispose()
 
@@ -397,7 +398,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 For n As Integer = 0 To acCivDoc.GetAlignmentIds.Count - 1 Step 1
@@ -451,7 +452,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 For n As Integer = 0 To oAli.GetProfileIds.Count - 1 Step 1
 
@@ -506,7 +507,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
 
                 ' At this point the transaction started above is already the top transaction.
@@ -567,7 +568,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -621,7 +622,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -667,7 +668,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
                 For n As Integer = 0 To acCivDoc.GetAlignmentIds.Count - 1 Step 1
@@ -707,7 +708,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -757,7 +758,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -810,7 +811,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -867,7 +868,7 @@ Public Class Civil3DApp
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -984,14 +985,14 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As CorridorCollection = acCivDoc.CorridorCollection
                 For n As Integer = 0 To objids.Count - 1 Step 1
                     objId = objids.Item(n)
                     If objId <> ObjectId.Null Then
-                        Dim acCorr As Corridor = TryCast(objId.GetObject(OpenMode.ForWrite), Corridor)
+                        Dim acCorr As Corridor = TryCast(objId.GetObject(OpenMode.ForRead), Corridor)
                         If Not acCorr Is Nothing Then combo.Items.Add(acCorr.Name)
                     End If
                 Next
@@ -1029,7 +1030,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = acCivDoc.SubassemblyCollection
                 If (objids IsNot Nothing) Then
@@ -1037,7 +1038,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     For Each objId In objids
 
                         If (objId <> ObjectId.Null) Then
-                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForWrite), Subassembly)
+                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForRead), Subassembly)
                             Dim lcol As LinkCollection = acPart.Links
                             For Each alink As Link In lcol
                                 'check codes
@@ -1097,7 +1098,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = acCivDoc.SubassemblyCollection
                 If (objids IsNot Nothing) Then
@@ -1105,7 +1106,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     For Each objId In objids
 
                         If (objId <> ObjectId.Null) Then
-                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForWrite), Subassembly)
+                            Dim acPart As Subassembly = TryCast(CurTrans.GetObject(objId, OpenMode.ForRead), Subassembly)
                             Dim lcol As LinkCollection = acPart.Links
                             For Each alink As Link In lcol
                                 'check codes
@@ -1165,7 +1166,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 Dim objids As SubassemblyCollection = Nothing
                 objids = acCivDoc.SubassemblyCollection
@@ -1175,7 +1176,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
 
                         If (objId <> ObjectId.Null) Then
 
-                            Dim acPart As Subassembly = CurTrans.GetObject(objId, OpenMode.ForWrite)
+                            Dim acPart As Subassembly = CurTrans.GetObject(objId, OpenMode.ForRead)
                             Dim sname As String = acPart.Name
 
                             If Not bFull Then
@@ -1244,7 +1245,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
         End If
 
         Try
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For Each point As Point3d In Points
@@ -1286,7 +1287,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
         End If
 
         Try
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For n As Integer = 0 To Points.Count - 1 Step 1
                     Dim point As Point3d = Points(n)
@@ -1335,7 +1336,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 CurTrans = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 IsOuterTransaction = True
             End If
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 pgId = CivilApplication.ActiveDocument.PointGroups.Item(Name)
 
                 If pgId <> ObjectId.Null Then
@@ -1375,7 +1376,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
                 For Each oid As ObjectId In acCivDoc.Styles.MarkerStyles
 
@@ -1418,7 +1419,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
@@ -1463,7 +1464,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                 IsOuterTransaction = True
             End If
 
-            Using CurTrans
+            Using If(IsOuterTransaction, CurTrans, Nothing)
 
                 Dim acCivDoc As CivilDocument = CivilApplication.ActiveDocument
 
