@@ -35,12 +35,13 @@ Friend Class frmCogoPoints2REG
                 Exit Sub
             End If
         End If
-        myStream = New System.IO.StreamWriter(sREGname)
-        If Err.Number <> 0 Then
+        Try
+            myStream = New System.IO.StreamWriter(sREGname)
+        Catch ex As System.Exception
             MsgBox("Can't open " & sREGname & " file for writing", MsgBoxStyle.Critical, Me.Text)
             Err.Clear()
             Exit Sub
-        End If
+        End Try
         NOOfPoints = 0
         For i = 0 To ListView1.Items.Count() - 1
             If ListView1.Items.Item(i).Checked Then

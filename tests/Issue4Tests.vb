@@ -218,4 +218,16 @@ Public Class Issue4Tests
         Near(New Point3d(520, 620, 72), Cols(r(1)).Item1)
         Assert.Equal(r(0), r(2))
     End Sub
+
+    <Fact>
+    Public Sub PGroup2REG_MissingFolderIsSaidAndTheFormStaysOpen()
+        Civil.CogoPoints.Add(New Point3d(1, 2, 3), "TOP", True)
+        Group("_All Points", all:=True)
+        Dim f As New frmCogoPoints2REG
+        ShowAndDo(f, Sub(x)
+                         f.txtFolder.Text = Path.Combine(Folder, "no-such-folder")
+                         Assert.StartsWith("Can't open", WithDialogs(Sub() f.cmdOK.PerformClick()).Single())
+                         Assert.True(f.Visible)
+                     End Sub)
+    End Sub
 End Class
