@@ -122,12 +122,11 @@ Friend Class frmSurfaceFromDISREG
             Dim X, Y, Z As Double
             While vLine IsNot Nothing
                 Err.Clear()
-                ' Fields are fixed-width: X in characters 11-20, Y in 21-30, Z in 31-40. Val reads
-                ' blank or non-numeric text as 0, so a short line still yields a point with 0 in
-                ' the missing fields.
-                X = Val(Mid(vLine, 11, 10))
-                Y = Val(Mid(vLine, 21, 10))
-                Z = Val(Mid(vLine, 31, 10))
+                ' Fields are fixed-width: X in characters 11-20, Y in 21-30, Z in 31-40. A blank
+                ' or non-numeric field sets Err, so a header, blank or short line is skipped.
+                X = Double.Parse(Mid(vLine, 11, 10), Globalization.CultureInfo.InvariantCulture)
+                Y = Double.Parse(Mid(vLine, 21, 10), Globalization.CultureInfo.InvariantCulture)
+                Z = Double.Parse(Mid(vLine, 31, 10), Globalization.CultureInfo.InvariantCulture)
 
                 If Err.Number = 0 Then
                     Dim aX As String = Format(X, "")
@@ -171,9 +170,9 @@ Friend Class frmSurfaceFromDISREG
             While vLine IsNot Nothing
                 vLineTemp = vLine
                 Err.Clear()
-                X = Val(Mid(vLine, 11, 10))
-                Y = Val(Mid(vLine, 21, 10))
-                Z = Val(Mid(vLine, 31, 10))
+                X = Double.Parse(Mid(vLine, 11, 10), Globalization.CultureInfo.InvariantCulture)
+                Y = Double.Parse(Mid(vLine, 21, 10), Globalization.CultureInfo.InvariantCulture)
+                Z = Double.Parse(Mid(vLine, 31, 10), Globalization.CultureInfo.InvariantCulture)
                 Dim ch As String = Mid(vLine, 41, 4)
                 If Err.Number = 0 Then
                     Dim aX As String = Format(X, "")
@@ -227,9 +226,9 @@ Friend Class frmSurfaceFromDISREG
             Dim X, Y, Z As Double
             While vLine IsNot Nothing
                 Err.Clear()
-                X = Val(Mid(vLine, 11, 10))
-                Y = Val(Mid(vLine, 21, 10))
-                Z = Val(Mid(vLine, 31, 10))
+                X = Double.Parse(Mid(vLine, 11, 10), Globalization.CultureInfo.InvariantCulture)
+                Y = Double.Parse(Mid(vLine, 21, 10), Globalization.CultureInfo.InvariantCulture)
+                Z = Double.Parse(Mid(vLine, 31, 10), Globalization.CultureInfo.InvariantCulture)
                 Dim aCod As String = Mid(vLine, 41, 3)
                 If Err.Number = 0 Then
                     Dim aPoint As New Point3d(X, Y, Z)

@@ -135,4 +135,16 @@ Public Class Issue3Tests
         Assert.Equal(1, Civil.GetSurfaceIds().Count)
         Assert.Equal(7, SurfaceNamed("Surface1").FindElevationAtXY(2, 2), 6)
     End Sub
+
+    <Fact>
+    Public Sub SurfFromDisReg_HeaderAndBlankLinesAreNoVertices()
+        Dim regFile = TempFile("head3.reg", "Points of the site", "", Reg(0, 1, 10, 10, 1), Reg(0, 2, 30, 10, 2), Reg(0, 3, 10, 30, 3))
+        Dim disFile = TempFile("head3.dis", "Breaklines", "", Dis(12, 12, 1, 1), Dis(20, 20, 2, 1))
+        Dim sq = {New Point3d(5, 5, 0), New Point3d(35, 5, 0), New Point3d(35, 35, 0), New Point3d(5, 35, 0), New Point3d(5, 5, 0)}
+        Dim bouFile = TempFile("head3.bou", {"Boundary", ""}.Concat(sq.Select(Function(p) Dis(p.X, p.Y, 0, 0))).ToArray())
+        ShowAndDo(New frmSurfaceFromDISREG, Sub(f) PressOK(f, regFile, disFile, bouFile))
+        Assert.Equal({"1 10 10 1", "2 30 10 2", "3 10 30 3"}, File.ReadAllLines(Path.ChangeExtension(regFile, "txt")))
+        Assert.Equal({"S12 12 1", " 20 20 2"}, File.ReadAllLines(Path.ChangeExtension(disFile, "flt")))
+        Assert.Equal(sq, Vertices(ModelSpace(Of Polyline3d)().Single()))
+    End Sub
 End Class
