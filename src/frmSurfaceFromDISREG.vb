@@ -144,6 +144,7 @@ Friend Class frmSurfaceFromDISREG
             End While
             sw.Close()
             sw2.Close()
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
             regFile = csvFile
             aNoPoints = True
         End If
@@ -210,6 +211,7 @@ Friend Class frmSurfaceFromDISREG
             br.Close()
             bw.Close()
             bw2.Close()
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
             ' The message appears only when at least one record had a negative code.
             If vExistBou Then
                 System.Windows.Forms.MessageBox.Show("Boundary file created: " & outFileBou)
@@ -259,6 +261,7 @@ Friend Class frmSurfaceFromDISREG
                     tr.Commit()
                 End Using
             End If
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
             ' A boundary alone is enough to build the surface, even with no points or breaklines.
             aNoBreaks = True
         End If

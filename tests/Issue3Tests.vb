@@ -137,6 +137,18 @@ Public Class Issue3Tests
     End Sub
 
     <Fact>
+    Public Sub SurfFromDisReg_LockedRegFileIsSaid_TheSurfaceOfThatNameStays()
+        Dim regFile = TempFile("locked3.reg", Reg(0, 1, 0, 0, 1), Reg(0, 2, 10, 0, 1), Reg(0, 3, 0, 10, 1))
+        ShowAndDo(New frmSurfaceFromDISREG, Sub(f) PressOK(f, regFile, ""))
+        Dim messages As List(Of String) = Nothing
+        Using File.Open(regFile, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            ShowAndDo(New frmSurfaceFromDISREG, Sub(f) messages = WithDialogs(Sub() Assert.False(PressOK(f, regFile, ""))))
+        End Using
+        Assert.Equal({"Cant create surface" & vbCrLf & regFile}, messages)
+        Assert.Equal(1, SurfaceNamed("Surface1").FindElevationAtXY(2, 2), 6)
+    End Sub
+
+    <Fact>
     Public Sub SurfFromDisReg_HeaderAndBlankLinesAreNoVertices()
         Dim regFile = TempFile("head3.reg", "Points of the site", "", Reg(0, 1, 10, 10, 1), Reg(0, 2, 30, 10, 2), Reg(0, 3, 10, 30, 3))
         Dim disFile = TempFile("head3.dis", "Breaklines", "", Dis(12, 12, 1, 1), Dis(20, 20, 2, 1))
