@@ -291,6 +291,7 @@ Public Class frmDISREGEXPORT2
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
             isCancelled = True
             Me.Close()
+            Exit Sub
         End Try
         isCancelled = False
         Me.Close()
