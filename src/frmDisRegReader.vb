@@ -261,6 +261,9 @@ Public Class frmDisRegReader
                 If bCommit Then myT.Commit()
             End Using
         Catch ex As autocad.Runtime.Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
+        Finally
+            objReader.Close()
         End Try
 
     End Sub
@@ -339,6 +342,8 @@ Public Class frmDisRegReader
             End Using
         Catch ex As autocad.Runtime.Exception
 
+        Finally
+            objReader.Close()
         End Try
 
     End Sub
