@@ -220,6 +220,8 @@ Friend Class frmSurf2RegDis
             writeFile.Close()
         Catch ex4 As Autodesk.Civil.CivilException
         Catch ex3 As Autodesk.AutoCAD.Runtime.Exception
+        Finally
+            If writeFile IsNot Nothing Then writeFile.Close()
         End Try
         ' If an exception is caught, the count of lines written so far is returned.
         Return i
@@ -297,6 +299,8 @@ Friend Class frmSurf2RegDis
 			writeFile.Close()
 		Catch ex4 As Autodesk.Civil.CivilException
 		Catch ex3 As Autodesk.AutoCAD.Runtime.Exception
+		Finally
+			If writeFile IsNot Nothing Then writeFile.Close()
 		End Try
 		Return iWriteCount
 	End Function
@@ -304,13 +308,13 @@ Friend Class frmSurf2RegDis
     Public Function SurfBreakLines2DisFile(ByRef sName As String, ByRef sFileName As String, ByRef sXYPrec As String, ByRef sZPrec As String, Optional ByVal bappend As Boolean = False) As Integer
         Dim iCount As Integer = 0
 		Dim i As Integer = 1
+		Dim writeFile As System.IO.StreamWriter = Nothing
 		Try
 			Dim civsurf As TinSurface = Nothing
 			civsurf = Civil3DApp.fOpenSurface(sName, OpenMode.ForRead)
             ' With no breaklines the function returns before opening the writer. The file is not
             ' created or truncated, and the result is 0.
             If civsurf.BreaklinesDefinition.Count = 0 Then Return 0
-			Dim writeFile As System.IO.StreamWriter = Nothing
 			writeFile = New System.IO.StreamWriter(sFileName, bappend)
             For ilist As Integer = 0 To civsurf.BreaklinesDefinition.Count - 1
                 Dim civBreaklines As SurfaceOperationAddBreakline = civsurf.BreaklinesDefinition.Item(ilist)
@@ -333,6 +337,8 @@ Friend Class frmSurf2RegDis
 			writeFile.Close()
 		Catch ex4 As Autodesk.Civil.CivilException
 		Catch ex3 As Autodesk.AutoCAD.Runtime.Exception
+		Finally
+			If writeFile IsNot Nothing Then writeFile.Close()
 		End Try
 		Return iCount
 	End Function
