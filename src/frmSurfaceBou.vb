@@ -130,6 +130,7 @@ Friend Class frmSurfaceBou
                 If optShow.Checked Then oAction = 1
 
                 Civil3DApp.AddBou(strObjectName, aObjectIDs, dMidOrd, oAction, bMakeBackup, bRemovePrevious, strDescription, True)
+                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Boundary not added")
 
             End If
 
