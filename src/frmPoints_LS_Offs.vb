@@ -199,7 +199,7 @@ Public Class frmPoints_LS_Offs
 
         If m_Dialog.ShowDialog() = DialogResult.OK Then
             ' OpenFile creates or overwrites the chosen file.
-            Using streamReader As New System.IO.StreamWriter(m_Dialog.OpenFile())
+            Using streamWriter As New System.IO.StreamWriter(m_Dialog.OpenFile())
 
                 Dim tr As Transaction = Nothing
                 Dim newTrans As Boolean = False
@@ -239,14 +239,14 @@ Public Class frmPoints_LS_Offs
                                         "," + point.Elevation.ToString(precsision) + _
                                         "," + StationP.ToString("0.00") + _
                                         "," + OffsetP.ToString("0.000")
-                                    streamReader.WriteLine(line)
+                                    streamWriter.WriteLine(line)
 
                                 Else
                                     ' In the REG layout, the point number is padded to width 6, and
                                     ' each coordinate, station and offset field to width 10, using the
                                     ' chosen precision.
                                     line = "  " + fpstring(6, "0", point.PointNumber) + "  " + fpstring(10, precsision, point.Easting, point.Northing, point.Elevation, "", StationP, OffsetP)
-                                    streamReader.WriteLine(line)
+                                    streamWriter.WriteLine(line)
                                 End If
 
                             Catch ex1 As CivilException
@@ -256,7 +256,7 @@ Public Class frmPoints_LS_Offs
                     End If
                     If newTrans Then tr.Abort()
                 End Using
-                streamReader.Close()
+                streamWriter.Close()
             End Using
         End If
         ' The form closes after this handler even when the save dialog was cancelled.
