@@ -469,9 +469,9 @@ Friend Class frmSurfacePointsAnnot1
         Try
             Dim objectId As Autodesk.AutoCAD.DatabaseServices.ObjectId = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.GetEntity("" & vbNewLine & "Select Alingment :").ObjectId
             Using myT As Autodesk.AutoCAD.DatabaseServices.Transaction = tm.StartTransaction
-                Dim mySurf As Autodesk.Civil.DatabaseServices.Alignment = TryCast(myT.GetObject(objectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Alignment)
-                If mySurf IsNot Nothing Then
-                    Me.combo_Alingment.Text = mySurf.Name
+                Dim myAlign As Autodesk.Civil.DatabaseServices.Alignment = TryCast(myT.GetObject(objectId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Alignment)
+                If myAlign IsNot Nothing Then
+                    Me.combo_Alingment.Text = myAlign.Name
                 End If
             End Using
         Catch objException As Autodesk.Civil.CivilException
