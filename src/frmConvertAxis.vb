@@ -94,19 +94,19 @@ Friend Class frmConvertAxis
 		
 		Dim opts As New Autodesk.Civil.DatabaseServices.PolylineOptions
 		Try
-			Dim azt As Autodesk.AutoCAD.DatabaseServices.Transaction = Nothing
+			Dim tr As Autodesk.AutoCAD.DatabaseServices.Transaction = Nothing
 			Dim Direct As Boolean = False
 			'Get Tramsaction
-			acd.GetTransaction(azt, Direct)
-			Dim ss As Integer = 1
+			acd.GetTransaction(tr, Direct)
+			Dim iAxisNumber As Integer = 1
 			
-			Using If(Direct, azt, Nothing)
+			Using If(Direct, tr, Nothing)
 				
 				Dim acBlkTbl As Autodesk.AutoCAD.DatabaseServices.BlockTable
-				acBlkTbl = azt.GetObject(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+				acBlkTbl = tr.GetObject(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 				
 				'Open model space
-				Using acBlkTblRec As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = azt.GetObject(acBlkTbl(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+				Using acBlkTblRec As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = tr.GetObject(acBlkTbl(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
 					Dim alignNames As Generic.List(Of String) = New Generic.List(Of String)
 					Call Civil3DApp.ListAlignments(alignNames)
 					Dim civDoc As Autodesk.Civil.ApplicationServices.CivilDocument = Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument
@@ -115,10 +115,10 @@ Friend Class frmConvertAxis
 					Dim alignLabelSetId As String = alignmentSettings.StyleSettings.AlignmentLabelSet.Value
 					For i As Integer = 0 To objSelSet.Count - 1
 						' Skip names already used in the drawing, e.g. with AX1 and AX2 taken the
-						' next alignment is AX3; ss is never reset, so probing resumes from the
+						' next alignment is AX3; iAxisNumber is never reset, so probing resumes from the
 						' last number used.
-						Do While alignNames.Contains("AX" & ss.ToString)
-							ss = ss + 1
+						Do While alignNames.Contains("AX" & iAxisNumber.ToString)
+							iAxisNumber = iAxisNumber + 1
 						Loop
 						Dim objId As Autodesk.AutoCAD.DatabaseServices.ObjectId = objSelSet(i)
 						opts.AddCurvesBetweenTangents = Me.optCurves.Checked
@@ -127,12 +127,12 @@ Friend Class frmConvertAxis
 						' A polyline that cannot be converted is skipped without stopping the
 						' rest.
 						Try
-							Autodesk.Civil.DatabaseServices.Alignment.Create(civDoc, opts, "AX" & ss.ToString, "", "0", alignStyleId, alignLabelSetId)
+							Autodesk.Civil.DatabaseServices.Alignment.Create(civDoc, opts, "AX" & iAxisNumber.ToString, "", "0", alignStyleId, alignLabelSetId)
 							' Record the new name so later polylines in this run do not probe it
-							' again; a failed Create leaves ss unchanged, so the next polyline
+							' again; a failed Create leaves iAxisNumber unchanged, so the next polyline
 							' tries the same name.
-							alignNames.Add("AX" & ss.ToString)
-							ss = ss + 1
+							alignNames.Add("AX" & iAxisNumber.ToString)
+							iAxisNumber = iAxisNumber + 1
 						Catch ex As Autodesk.AutoCAD.Runtime.Exception
 							
 						End Try
@@ -140,7 +140,7 @@ Friend Class frmConvertAxis
 					
 				End Using
 				'finish transaction if it is Own
-				If Direct = True Then azt.Commit()
+				If Direct = True Then tr.Commit()
 			End Using
 		Catch ex As Autodesk.Civil.CivilException
 			
