@@ -144,7 +144,7 @@ Friend Class frmSurfaceFromDISREG
             End While
             sw.Close()
             sw2.Close()
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             regFile = csvFile
             aNoPoints = True
         End If
@@ -211,7 +211,7 @@ Friend Class frmSurfaceFromDISREG
             br.Close()
             bw.Close()
             bw2.Close()
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             ' The message appears only when at least one record had a negative code.
             If vExistBou Then
                 System.Windows.Forms.MessageBox.Show("Boundary file created: " & outFileBou)
@@ -261,7 +261,7 @@ Friend Class frmSurfaceFromDISREG
                     tr.Commit()
                 End Using
             End If
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             ' A boundary alone is enough to build the surface, even with no points or breaklines.
             aNoBreaks = True
         End If
@@ -276,9 +276,8 @@ Friend Class frmSurfaceFromDISREG
                                                    vMaxTriang,
                                                    Me.chkZoom.Checked, "")
         Else
-            ' 16 shows the critical icon. Exiting here keeps the form open so the inputs can be
-            ' corrected.
-            MsgBox("Cant create surface", 16, Me.Text) : Exit Sub
+            ' Exiting here keeps the form open so the inputs can be corrected.
+            MsgBox("Cant create surface", MsgBoxStyle.Critical, Me.Text) : Exit Sub
         End If
 
 
