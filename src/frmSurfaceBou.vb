@@ -80,7 +80,7 @@ Friend Class frmSurfaceBou
         ' Errors while filling the lists are ignored, so the form can open with empty combos.
         On Error Resume Next
         comboGround.Items.Clear()
-        Civil3DApp.fFillSurfacesCombo(comboGround, 0)
+        Civil3DApp.fFillSurfacesCombo(comboGround, Autodesk.Civil.SurfaceType.Tin)
         If comboGround.Items.Count > 0 Then
             comboGround.SelectedIndex = 0
         End If
@@ -124,10 +124,10 @@ Friend Class frmSurfaceBou
                     aObjectIDs.Add(oID)
                 Next
 
-                ' The Hide default of 2 also applies when neither radio is checked.
-                Dim oAction As Autodesk.Civil.SurfaceBoundaryType = 2
-                If optHide.Checked Then oAction = 2
-                If optShow.Checked Then oAction = 1
+                ' The Hide default also applies when neither radio is checked.
+                Dim oAction As Autodesk.Civil.SurfaceBoundaryType = Autodesk.Civil.SurfaceBoundaryType.Hide
+                If optHide.Checked Then oAction = Autodesk.Civil.SurfaceBoundaryType.Hide
+                If optShow.Checked Then oAction = Autodesk.Civil.SurfaceBoundaryType.Show
 
                 Civil3DApp.AddBou(strObjectName, aObjectIDs, dMidOrd, oAction, bMakeBackup, bRemovePrevious, strDescription, True)
                 If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Boundary not added")
