@@ -245,19 +245,19 @@ Friend Class frmSurfaceFromDISREG
             ' when no polyline is drawn.
             If coll.Count > 1 Then
                 Dim db As Database = DocumentManager.MdiActiveDocument.Database
-                Dim btr As Autodesk.AutoCAD.ApplicationServices.TransactionManager = db.TransactionManager
-                Using tr As Transaction = btr.StartTransaction()
+                Dim tm As Autodesk.AutoCAD.ApplicationServices.TransactionManager = db.TransactionManager
+                Using tr As Transaction = tm.StartTransaction()
                     area = New Polyline3d(Poly3dType.SimplePoly, coll, False)
                     Dim bt As BlockTable
-                    bt = btr.GetObject(db.BlockTableId, OpenMode.ForRead, False)
+                    bt = tm.GetObject(db.BlockTableId, OpenMode.ForRead, False)
                     objId = _
-                      CType(btr.GetObject(bt.Item _
+                      CType(tm.GetObject(bt.Item _
                       (BlockTableRecord.ModelSpace), OpenMode.ForWrite, False),  _
                     BlockTableRecord _
                     ).AppendEntity(area)
                     ' The new entity must be registered with the transaction after AppendEntity,
                     ' or the commit does not keep it.
-                    btr.AddNewlyCreatedDBObject(area, True)
+                    tm.AddNewlyCreatedDBObject(area, True)
                     tr.Commit()
                 End Using
             End If
