@@ -115,9 +115,9 @@ Friend Class frmSurfaceFromDISREG
             ' file of that name.
             Dim csvFile As String = IO.Path.ChangeExtension(vFile, "txt")
 
-            Dim sw As IO.StreamReader = New IO.StreamReader(vFile)
+            Dim sr As IO.StreamReader = New IO.StreamReader(vFile)
             Dim sw2 As IO.StreamWriter = New IO.StreamWriter(csvFile)
-            Dim vLine As String = sw.ReadLine()
+            Dim vLine As String = sr.ReadLine()
             Dim vNoPoint As Long = 0
             Dim X, Y, Z As Double
             While vLine IsNot Nothing
@@ -140,9 +140,9 @@ Friend Class frmSurfaceFromDISREG
                 Else
                     Err.Clear()
                 End If
-                vLine = sw.ReadLine()
+                vLine = sr.ReadLine()
             End While
-            sw.Close()
+            sr.Close()
             sw2.Close()
             If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             regFile = csvFile
