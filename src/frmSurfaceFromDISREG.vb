@@ -102,7 +102,7 @@ Friend Class frmSurfaceFromDISREG
         ' Parse failures set Err instead of throwing, so each loop clears Err before reading a
         ' line and skips any line that leaves Err set.
         On Error Resume Next
-        Dim aNoPoints, aNoBreaks As Boolean
+        Dim aHasPoints, aHasBreaks As Boolean
         Dim area As Polyline3d = Nothing
 
         Dim regFile As String = ""
@@ -146,7 +146,7 @@ Friend Class frmSurfaceFromDISREG
             sw2.Close()
             If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             regFile = csvFile
-            aNoPoints = True
+            aHasPoints = True
         End If
 
         vFile = Me.txtDisFile.Text
@@ -217,7 +217,7 @@ Friend Class frmSurfaceFromDISREG
                 System.Windows.Forms.MessageBox.Show("Boundary file created: " & outFileBou)
             End If
             disFile = outFileChar
-            aNoBreaks = True
+            aHasBreaks = True
         End If
         vFile = txtBouFile.Text
         If vFile <> "" And Me.chkBOU.Checked And IO.File.Exists(vFile) Then
@@ -263,9 +263,9 @@ Friend Class frmSurfaceFromDISREG
             End If
             If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             ' A boundary alone is enough to build the surface, even with no points or breaklines.
-            aNoBreaks = True
+            aHasBreaks = True
         End If
-        If aNoPoints Or aNoBreaks Then
+        If aHasPoints Or aHasBreaks Then
             Dim vSurfaceName As String
             Dim vMaxTriang As Double
             vSurfaceName = Module_UserInterfaseUtils.fGetTxtVal(Me.txtModel.Text, "Surface1")
