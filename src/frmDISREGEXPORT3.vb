@@ -125,7 +125,7 @@ Public Class frmDISREGEXPORT3
         ' C_PtNo is 2 and G_RegCount is 3.
         Dim C_PtNo As Long = -1
         G_RegCount = 0
-        Dim iii As Long, bInUse As Boolean
+        Dim bInUse As Boolean
 
         ' Start Transaction that opens DB Objects
         Dim x As Double, y As Double, z As Double
@@ -256,9 +256,7 @@ Public Class frmDISREGEXPORT3
                             pb1.Visible = True
                             pb1.Minimum = 0 : pb1.Maximum = 100
                         End If
-                        iii = C_PtNo
-
-                        Dim sLine As String = "  " & fpstring(6, "0", iii) & "  " & fpstring(10, sPrec, x, y, z)
+                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, x, y, z)
                         sw.WriteLine(sLine)
 
                         G_RegCount += 1
@@ -299,7 +297,7 @@ Public Class frmDISREGEXPORT3
         Dim sItem As String
 
         Dim C_PtNo As Long = -1
-        Dim iii As Long, jjj As Integer
+        Dim jjj As Integer
         jjj = 0
         Dim bInUse As Boolean
 
@@ -399,11 +397,10 @@ Public Class frmDISREGEXPORT3
                                             pb1.Minimum = 0 : pb1.Maximum = 100
                                         End If
 
-                                        iii = C_PtNo
                                         bInclude = True
                                         ' Point numbers run on across all polylines in the file,
                                         ' while the trailing field identifies the polyline.
-                                        Dim sLine As String = "  " & fpstring(6, "0", iii) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", jjj)
+                                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", jjj)
                                         sw.WriteLine(sLine)
                                         g_DisPoints += 1
 
