@@ -297,8 +297,8 @@ Public Class frmDISREGEXPORT3
         Dim sItem As String
 
         Dim C_PtNo As Long = -1
-        Dim jjj As Integer
-        jjj = 0
+        Dim iLineId As Integer
+        iLineId = 0
         Dim bInUse As Boolean
 
         Dim sPrec As String = ComboPrec.Text
@@ -378,8 +378,8 @@ Public Class frmDISREGEXPORT3
                             ' The line id cycles through 1..99, so the 100th exported polyline
                             ' reuses id 1. It advances even when every point of the polyline is
                             ' skipped for zero Z.
-                            jjj += 1
-                            If jjj > 99 Then jjj = 1
+                            iLineId += 1
+                            If iLineId > 99 Then iLineId = 1
 
                             Dim bInclude As Boolean = False
 
@@ -400,7 +400,7 @@ Public Class frmDISREGEXPORT3
                                         bInclude = True
                                         ' Point numbers run on across all polylines in the file,
                                         ' while the trailing field identifies the polyline.
-                                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", jjj)
+                                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", iLineId)
                                         sw.WriteLine(sLine)
                                         g_DisPoints += 1
 
