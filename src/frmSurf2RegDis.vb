@@ -83,27 +83,27 @@ Friend Class frmSurf2RegDis
 			sDisFileName = txtFolder.Text & "\" & txtDIS.Text
 			' iTriangles is still 0 here because the triangle pass runs later. So the breakline
 			' pass always starts a new DIS file, and the triangle pass may then append to it.
-			Dim bfirstwrite As Boolean = False
-			If iTriangles > 0 Then bfirstwrite = True
+			Dim bAppend As Boolean = False
+			If iTriangles > 0 Then bAppend = True
 			' The local names are swapped here, and so is the argument order in the call below, so
 			' the function's XY parameter still gets comboXYPrec and its Z parameter still gets
 			' ComboZprec.
 			sZprec = comboXYPrec.Text
 			sXYPrec = ComboZprec.Text
-			iBreakLines = SurfBreakLines2DisFile(sSurfName, sDisFileName, sZprec, sXYPrec, bfirstwrite)
+			iBreakLines = SurfBreakLines2DisFile(sSurfName, sDisFileName, sZprec, sXYPrec, bAppend)
 			sRes = sRes & vbCrLf & iBreakLines.ToString & " Breaklines exported to DIS file"
 			sRes = sRes & vbCrLf
 		End If
 		
 		If chkDIS.Checked = True Then
 			sDisFileName = txtFolder.Text & "\" & txtDIS.Text
-			Dim bfirstwrite As Boolean = False
+			Dim bAppend As Boolean = False
 			' Append only when breaklines were written. Otherwise the triangle pass replaces any
 			' existing file of the same name.
-			If iBreakLines > 0 Then bfirstwrite = True
+			If iBreakLines > 0 Then bAppend = True
 			sXYPrec = comboXYPrec.Text
 			sZprec = ComboZprec.Text
-			iTriangles = SurfTriang2DisFile(sSurfName, sDisFileName, sXYPrec, sZprec, bfirstwrite)
+			iTriangles = SurfTriang2DisFile(sSurfName, sDisFileName, sXYPrec, sZprec, bAppend)
 			sRes = sRes & vbCrLf & iTriangles.ToString & " Edges exported to DIS file"
 			sRes = sRes & vbCrLf
 		End If
