@@ -245,13 +245,13 @@ Friend Class frmSurf2RegDis
             Dim civTriangles = civsurf.GetTriangles(False)
             Dim j As Integer = 1
             For Each civTriangle As TinSurfaceTriangle In civTriangles
-                Dim iPointindex As Integer
+                Dim iEdgeIndex As Integer
                 Dim sline1, sline2 As String
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge1, Nothing))
+                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge1, Nothing))
                 ' Neighbouring triangles share edges, so iDone keeps each edge index the first
                 ' time it is seen. That way each edge is written only once.
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge1.Vertex1.Location
                     pval2 = civTriangle.Edge1.Vertex2.Location
@@ -267,9 +267,9 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge2, Nothing))
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge2, Nothing))
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge2.Vertex1.Location
                     pval2 = civTriangle.Edge2.Vertex2.Location
@@ -281,9 +281,9 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge3, Nothing))
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge3, Nothing))
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge3.Vertex1.Location
                     pval2 = civTriangle.Edge3.Vertex2.Location
