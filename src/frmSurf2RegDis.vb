@@ -237,7 +237,7 @@ Friend Class frmSurf2RegDis
             Dim civsurf As TinSurface = Civil3DApp.fOpenSurface(sName, OpenMode.ForRead)
             ' Gets the non-public Index property of TinSurfaceEdge by reflection. It is used as
             ' the key that identifies an edge.
-            Dim piP1 As System.Reflection.PropertyInfo = GetType(TinSurfaceEdge).GetProperty("Index", _
+            Dim piEdgeIndex As System.Reflection.PropertyInfo = GetType(TinSurfaceEdge).GetProperty("Index", _
               Reflection.BindingFlags.Instance Or _
               Reflection.BindingFlags.NonPublic)
 
@@ -247,7 +247,7 @@ Friend Class frmSurf2RegDis
             For Each civTriangle As TinSurfaceTriangle In civTriangles
                 Dim iEdgeIndex As Integer
                 Dim sline1, sline2 As String
-                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge1, Nothing))
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge1, Nothing))
                 ' Neighbouring triangles share edges, so iDone keeps each edge index the first
                 ' time it is seen. That way each edge is written only once.
                 If iDone.IndexOf(iEdgeIndex) < 0 Then
@@ -267,7 +267,7 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge2, Nothing))
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge2, Nothing))
                 If iDone.IndexOf(iEdgeIndex) < 0 Then
                     iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
@@ -281,7 +281,7 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iEdgeIndex = CInt(piP1.GetValue(civTriangle.Edge3, Nothing))
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge3, Nothing))
                 If iDone.IndexOf(iEdgeIndex) < 0 Then
                     iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
