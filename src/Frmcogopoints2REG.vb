@@ -10,7 +10,7 @@ Friend Class frmCogoPoints2REG
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         Dim i As Integer
-        Dim iPG, sError As Short
+        Dim iPG, iAnswer As Short
         Dim sREGname, parMes As String
         Dim myStream As System.IO.StreamWriter
         Dim NOOfPoints As Integer
@@ -27,10 +27,10 @@ Friend Class frmCogoPoints2REG
         myStream = Nothing
         If System.IO.File.Exists(sREGname) Then
             parMes = "REG(point) file " & sREGname & " alredy exsist" & vbCrLf & "Overwrite ?"
-            sError = MsgBox(parMes, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Me.Text)
+            iAnswer = MsgBox(parMes, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Me.Text)
             ' On Yes the code falls through, and the StreamWriter replaces the existing file.
-            If sError = MsgBoxResult.Yes Then
-            ElseIf sError = MsgBoxResult.No Then
+            If iAnswer = MsgBoxResult.Yes Then
+            ElseIf iAnswer = MsgBoxResult.No Then
                 Err.Clear()
                 Exit Sub
             End If
