@@ -158,11 +158,11 @@ Friend Class frmCogoPoints2REG
                         Dim pg As PointGroup = TryCast(id.GetObject(OpenMode.ForRead), PointGroup)
                         If pg IsNot Nothing Then
                             With pg
-                                Dim lixs As ListViewItem
-                                lixs = ListView1.Items.Add(.Name)
-                                lixs.SubItems.Add(.PointsCount.ToString)
+                                Dim liItem As ListViewItem
+                                liItem = ListView1.Items.Add(.Name)
+                                liItem.SubItems.Add(.PointsCount.ToString)
                                 ' "_All Points" is checked by default, matched case-insensitively.
-                                If UCase(.Name) = UCase("_All Points") Then lixs.Checked = True
+                                If UCase(.Name) = UCase("_All Points") Then liItem.Checked = True
                             End With
                         End If
                     End If
