@@ -125,7 +125,7 @@ Public Class frmDISREGEXPORT3
         ' C_PtNo is 2 and G_RegCount is 3.
         Dim C_PtNo As Long = -1
         G_RegCount = 0
-        Dim iii As Long, bInUse As Boolean
+        Dim bInUse As Boolean
 
         ' Start Transaction that opens DB Objects
         Dim x As Double, y As Double, z As Double
@@ -256,9 +256,7 @@ Public Class frmDISREGEXPORT3
                             pb1.Visible = True
                             pb1.Minimum = 0 : pb1.Maximum = 100
                         End If
-                        iii = C_PtNo
-
-                        Dim sLine As String = "  " & fpstring(6, "0", iii) & "  " & fpstring(10, sPrec, x, y, z)
+                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, x, y, z)
                         sw.WriteLine(sLine)
 
                         G_RegCount += 1
@@ -299,8 +297,8 @@ Public Class frmDISREGEXPORT3
         Dim sItem As String
 
         Dim C_PtNo As Long = -1
-        Dim iii As Long, jjj As Integer
-        jjj = 0
+        Dim iLineId As Integer
+        iLineId = 0
         Dim bInUse As Boolean
 
         Dim sPrec As String = ComboPrec.Text
@@ -380,8 +378,8 @@ Public Class frmDISREGEXPORT3
                             ' The line id cycles through 1..99, so the 100th exported polyline
                             ' reuses id 1. It advances even when every point of the polyline is
                             ' skipped for zero Z.
-                            jjj += 1
-                            If jjj > 99 Then jjj = 1
+                            iLineId += 1
+                            If iLineId > 99 Then iLineId = 1
 
                             Dim bInclude As Boolean = False
 
@@ -399,11 +397,10 @@ Public Class frmDISREGEXPORT3
                                             pb1.Minimum = 0 : pb1.Maximum = 100
                                         End If
 
-                                        iii = C_PtNo
                                         bInclude = True
                                         ' Point numbers run on across all polylines in the file,
                                         ' while the trailing field identifies the polyline.
-                                        Dim sLine As String = "  " & fpstring(6, "0", iii) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", jjj)
+                                        Dim sLine As String = "  " & fpstring(6, "0", C_PtNo) & "  " & fpstring(10, sPrec, .X, .Y, .Z) & fpstring(3, "0", iLineId)
                                         sw.WriteLine(sLine)
                                         g_DisPoints += 1
 

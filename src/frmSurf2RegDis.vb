@@ -83,27 +83,27 @@ Friend Class frmSurf2RegDis
 			sDisFileName = txtFolder.Text & "\" & txtDIS.Text
 			' iTriangles is still 0 here because the triangle pass runs later. So the breakline
 			' pass always starts a new DIS file, and the triangle pass may then append to it.
-			Dim bfirstwrite As Boolean = False
-			If iTriangles > 0 Then bfirstwrite = True
+			Dim bAppend As Boolean = False
+			If iTriangles > 0 Then bAppend = True
 			' The local names are swapped here, and so is the argument order in the call below, so
 			' the function's XY parameter still gets comboXYPrec and its Z parameter still gets
 			' ComboZprec.
 			sZprec = comboXYPrec.Text
 			sXYPrec = ComboZprec.Text
-			iBreakLines = SurfBreakLines2DisFile(sSurfName, sDisFileName, sZprec, sXYPrec, bfirstwrite)
+			iBreakLines = SurfBreakLines2DisFile(sSurfName, sDisFileName, sZprec, sXYPrec, bAppend)
 			sRes = sRes & vbCrLf & iBreakLines.ToString & " Breaklines exported to DIS file"
 			sRes = sRes & vbCrLf
 		End If
 		
 		If chkDIS.Checked = True Then
 			sDisFileName = txtFolder.Text & "\" & txtDIS.Text
-			Dim bfirstwrite As Boolean = False
+			Dim bAppend As Boolean = False
 			' Append only when breaklines were written. Otherwise the triangle pass replaces any
 			' existing file of the same name.
-			If iBreakLines > 0 Then bfirstwrite = True
+			If iBreakLines > 0 Then bAppend = True
 			sXYPrec = comboXYPrec.Text
 			sZprec = ComboZprec.Text
-			iTriangles = SurfTriang2DisFile(sSurfName, sDisFileName, sXYPrec, sZprec, bfirstwrite)
+			iTriangles = SurfTriang2DisFile(sSurfName, sDisFileName, sXYPrec, sZprec, bAppend)
 			sRes = sRes & vbCrLf & iTriangles.ToString & " Edges exported to DIS file"
 			sRes = sRes & vbCrLf
 		End If
@@ -237,7 +237,7 @@ Friend Class frmSurf2RegDis
             Dim civsurf As TinSurface = Civil3DApp.fOpenSurface(sName, OpenMode.ForRead)
             ' Gets the non-public Index property of TinSurfaceEdge by reflection. It is used as
             ' the key that identifies an edge.
-            Dim piP1 As System.Reflection.PropertyInfo = GetType(TinSurfaceEdge).GetProperty("Index", _
+            Dim piEdgeIndex As System.Reflection.PropertyInfo = GetType(TinSurfaceEdge).GetProperty("Index", _
               Reflection.BindingFlags.Instance Or _
               Reflection.BindingFlags.NonPublic)
 
@@ -245,13 +245,13 @@ Friend Class frmSurf2RegDis
             Dim civTriangles = civsurf.GetTriangles(False)
             Dim j As Integer = 1
             For Each civTriangle As TinSurfaceTriangle In civTriangles
-                Dim iPointindex As Integer
+                Dim iEdgeIndex As Integer
                 Dim sline1, sline2 As String
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge1, Nothing))
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge1, Nothing))
                 ' Neighbouring triangles share edges, so iDone keeps each edge index the first
                 ' time it is seen. That way each edge is written only once.
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge1.Vertex1.Location
                     pval2 = civTriangle.Edge1.Vertex2.Location
@@ -267,9 +267,9 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge2, Nothing))
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge2, Nothing))
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge2.Vertex1.Location
                     pval2 = civTriangle.Edge2.Vertex2.Location
@@ -281,9 +281,9 @@ Friend Class frmSurf2RegDis
                     If j >= 100 Then j = 1
                     iWriteCount += 1
                 End If
-                iPointindex = CInt(piP1.GetValue(civTriangle.Edge3, Nothing))
-                If iDone.IndexOf(iPointindex) < 0 Then
-                    iDone.Add(iPointindex)
+                iEdgeIndex = CInt(piEdgeIndex.GetValue(civTriangle.Edge3, Nothing))
+                If iDone.IndexOf(iEdgeIndex) < 0 Then
+                    iDone.Add(iEdgeIndex)
                     Dim pval1, pval2 As Point3d
                     pval1 = civTriangle.Edge3.Vertex1.Location
                     pval2 = civTriangle.Edge3.Vertex2.Location

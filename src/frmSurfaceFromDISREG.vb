@@ -102,7 +102,7 @@ Friend Class frmSurfaceFromDISREG
         ' Parse failures set Err instead of throwing, so each loop clears Err before reading a
         ' line and skips any line that leaves Err set.
         On Error Resume Next
-        Dim aNoPoints, aNoBreaks As Boolean
+        Dim aHasPoints, aHasBreaks As Boolean
         Dim area As Polyline3d = Nothing
 
         Dim regFile As String = ""
@@ -115,9 +115,9 @@ Friend Class frmSurfaceFromDISREG
             ' file of that name.
             Dim csvFile As String = IO.Path.ChangeExtension(vFile, "txt")
 
-            Dim sw As IO.StreamReader = New IO.StreamReader(vFile)
+            Dim sr As IO.StreamReader = New IO.StreamReader(vFile)
             Dim sw2 As IO.StreamWriter = New IO.StreamWriter(csvFile)
-            Dim vLine As String = sw.ReadLine()
+            Dim vLine As String = sr.ReadLine()
             Dim vNoPoint As Long = 0
             Dim X, Y, Z As Double
             While vLine IsNot Nothing
@@ -140,13 +140,13 @@ Friend Class frmSurfaceFromDISREG
                 Else
                     Err.Clear()
                 End If
-                vLine = sw.ReadLine()
+                vLine = sr.ReadLine()
             End While
-            sw.Close()
+            sr.Close()
             sw2.Close()
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             regFile = csvFile
-            aNoPoints = True
+            aHasPoints = True
         End If
 
         vFile = Me.txtDisFile.Text
@@ -211,13 +211,13 @@ Friend Class frmSurfaceFromDISREG
             br.Close()
             bw.Close()
             bw2.Close()
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             ' The message appears only when at least one record had a negative code.
             If vExistBou Then
                 System.Windows.Forms.MessageBox.Show("Boundary file created: " & outFileBou)
             End If
             disFile = outFileChar
-            aNoBreaks = True
+            aHasBreaks = True
         End If
         vFile = txtBouFile.Text
         If vFile <> "" And Me.chkBOU.Checked And IO.File.Exists(vFile) Then
@@ -245,27 +245,27 @@ Friend Class frmSurfaceFromDISREG
             ' when no polyline is drawn.
             If coll.Count > 1 Then
                 Dim db As Database = DocumentManager.MdiActiveDocument.Database
-                Dim btr As Autodesk.AutoCAD.ApplicationServices.TransactionManager = db.TransactionManager
-                Using tr As Transaction = btr.StartTransaction()
+                Dim tm As Autodesk.AutoCAD.ApplicationServices.TransactionManager = db.TransactionManager
+                Using tr As Transaction = tm.StartTransaction()
                     area = New Polyline3d(Poly3dType.SimplePoly, coll, False)
                     Dim bt As BlockTable
-                    bt = btr.GetObject(db.BlockTableId, OpenMode.ForRead, False)
+                    bt = tm.GetObject(db.BlockTableId, OpenMode.ForRead, False)
                     objId = _
-                      CType(btr.GetObject(bt.Item _
+                      CType(tm.GetObject(bt.Item _
                       (BlockTableRecord.ModelSpace), OpenMode.ForWrite, False),  _
                     BlockTableRecord _
                     ).AppendEntity(area)
                     ' The new entity must be registered with the transaction after AppendEntity,
                     ' or the commit does not keep it.
-                    btr.AddNewlyCreatedDBObject(area, True)
+                    tm.AddNewlyCreatedDBObject(area, True)
                     tr.Commit()
                 End Using
             End If
-            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, 16, Me.Text) : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Cant create surface" & vbCrLf & vFile, MsgBoxStyle.Critical, Me.Text) : Exit Sub
             ' A boundary alone is enough to build the surface, even with no points or breaklines.
-            aNoBreaks = True
+            aHasBreaks = True
         End If
-        If aNoPoints Or aNoBreaks Then
+        If aHasPoints Or aHasBreaks Then
             Dim vSurfaceName As String
             Dim vMaxTriang As Double
             vSurfaceName = Module_UserInterfaseUtils.fGetTxtVal(Me.txtModel.Text, "Surface1")
@@ -276,9 +276,8 @@ Friend Class frmSurfaceFromDISREG
                                                    vMaxTriang,
                                                    Me.chkZoom.Checked, "")
         Else
-            ' 16 shows the critical icon. Exiting here keeps the form open so the inputs can be
-            ' corrected.
-            MsgBox("Cant create surface", 16, Me.Text) : Exit Sub
+            ' Exiting here keeps the form open so the inputs can be corrected.
+            MsgBox("Cant create surface", MsgBoxStyle.Critical, Me.Text) : Exit Sub
         End If
 
 
