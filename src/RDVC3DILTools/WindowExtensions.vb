@@ -12,12 +12,12 @@ Module WindowExtensions
         ' The same offset is added to X and Y, so the form's top-left corner sits 50 units right
         ' of and below the main window's top-left corner.
         Dim offsetFromControlEnvelope As Double = 50
-        Dim AfterFrom11Offset As New Point
-        AfterFrom11Offset = Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.DeviceIndependentLocation
+        Dim mainWindowLocation As New Point
+        mainWindowLocation = Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.DeviceIndependentLocation
         Dim size = Autodesk.AutoCAD.ApplicationServices.Core.Application.MainWindow.DeviceIndependentSize
         ' CInt rounds to the nearest whole number, and exact halves go to the even number.
-        value.Left = CInt(AfterFrom11Offset.X + offsetFromControlEnvelope)
-        value.Top = CInt(AfterFrom11Offset.Y + offsetFromControlEnvelope)
+        value.Left = CInt(mainWindowLocation.X + offsetFromControlEnvelope)
+        value.Top = CInt(mainWindowLocation.Y + offsetFromControlEnvelope)
     End Sub
 End Module
 End Namespace
