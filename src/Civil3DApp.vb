@@ -794,7 +794,7 @@ Public Class Civil3DApp
     ''' Lists the profiles of the alignment named sAliName, ignoring case. If several alignments
     ''' match, the profiles of all of them are added.
     ''' </summary>
-    Public Shared Sub fpstringofilesComboList(ByVal sAliName As String, ByRef combo As ComboBox)
+    Public Shared Sub fProfilesComboList(ByVal sAliName As String, ByRef combo As ComboBox)
 
         combo.Items.Clear()
         Dim prId As ObjectId = ObjectId.Null
@@ -852,7 +852,7 @@ Public Class Civil3DApp
 
     End Sub
 
-    Public Shared Sub fpstringofilesComboList(ByVal sAliName As String, ByRef combo As ListBox)
+    Public Shared Sub fProfilesComboList(ByVal sAliName As String, ByRef combo As ListBox)
 
         combo.Items.Clear()
         Dim prId As ObjectId = ObjectId.Null
