@@ -623,15 +623,15 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim ids() As ObjectId = pres.Value.GetObjectIds
             Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
             Dim tr As Transaction = Nothing
-            Dim bCandel As Boolean = False
+            Dim bNewTrans As Boolean = False
             Try
-                acd.GetTransaction(tr, bCandel)
-                Using If(bCandel, tr, Nothing)
+                acd.GetTransaction(tr, bNewTrans)
+                Using If(bNewTrans, tr, Nothing)
                     For Each oId As ObjectId In ids
                         Dim ent As Entity = tr.GetObject(oId, OpenMode.ForWrite, True)
                         ent.Erase(True)
                     Next
-                    If bCandel Then
+                    If bNewTrans Then
                         tr.Commit()
                     End If
                 End Using
@@ -646,10 +646,10 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
     Public Sub AddTextStyle()
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Dim tr As Transaction = Nothing
-        Dim bCandel As Boolean = False
+        Dim bNewTrans As Boolean = False
         Try
-            acd.GetTransaction(tr, bCandel)
-            Using If(bCandel, tr, Nothing)
+            acd.GetTransaction(tr, bNewTrans)
+            Using If(bNewTrans, tr, Nothing)
                 Dim cTextStyleName As String = "Civil3dIL_simhebFont"
                 Dim mTextStyleTbl As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite, False)
                 ' An existing style of this name is left unchanged.
@@ -668,7 +668,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                     mTextStyleTbl.Add(oRecord)
                     tr.AddNewlyCreatedDBObject(oRecord, True)
                 End If
-                If bCandel Then
+                If bNewTrans Then
                     tr.Commit()
                 End If
             End Using
@@ -1141,10 +1141,10 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
             .GenerateLayout()
         End With
         Dim oTrans As Transaction = Nothing
-        Dim bCandel As Boolean = False
-        acd.GetTransaction(oTrans, bCandel)
+        Dim bNewTrans As Boolean = False
+        acd.GetTransaction(oTrans, bNewTrans)
         Try
-            Using If(bCandel, oTrans, Nothing)
+            Using If(bNewTrans, oTrans, Nothing)
 
                 Dim bt As BlockTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = oTrans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -1152,7 +1152,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
                     oTrans.AddNewlyCreatedDBObject(oTable, True)
                 End Using
 
-                If bCandel Then oTrans.Commit()
+                If bNewTrans Then oTrans.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
