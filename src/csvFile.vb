@@ -236,12 +236,12 @@ Public Class csvFile
         If _empty = True Then
             Throw New fieldNotFoundException()
         End If
-        Dim numcolumn As Integer = _rows.Count
+        Dim newRow As Integer = _rows.Count
         _rows.Add(New List(Of String))
         For i As Integer = 1 To _rows(0).Count
-            _rows(numcolumn).Add("")
+            _rows(newRow).Add("")
         Next
-        Return numcolumn
+        Return newRow
     End Function
     Public Function addRecord(ByVal data() As String) As Integer
         Dim i As Integer
