@@ -87,31 +87,31 @@ Module AcadUtilsFunctions
     ''' π.
     ''' </summary>
     Public Function fGrad2Rrad(ByVal dGrad As Double) As Double
-        Return CDbl(dGrad * (Math.Atan(1) * 4) / 180)
+        Return dGrad * (Math.Atan(1) * 4) / 180
     End Function
     ''' <summary>
     ''' Inverse of fGrad2Rrad: π/2 gives 90.
     ''' </summary>
     Public Function fRad2Grad(ByVal dRad As Double) As Double
-        Return CDbl(dRad * 180 / (Math.Atan(1) * 4))
+        Return dRad * 180 / (Math.Atan(1) * 4)
     End Function
     Public Function dPi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4)))
+        Return ((Math.Atan(1) * 4))
     End Function
     ''' <summary>
     ''' Same value as dPi_val.
     ''' </summary>
     Public Function d1Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4)))
+        Return ((Math.Atan(1) * 4))
     End Function
     Public Function d2Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 8)))
+        Return ((Math.Atan(1) * 8))
     End Function
     ''' <summary>
     ''' π/2, about 1.5708.
     ''' </summary>
     Public Function d05Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4) / 2))
+        Return ((Math.Atan(1) * 4) / 2)
     End Function
     ''' <summary>
     ''' The new layer is a copy of the record of the layer the entity oId sits on, so only the name
@@ -520,8 +520,8 @@ Module AcadUtilsFunctions
   ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2))
         Return d
     End Function
     Public Function Dst2P _
@@ -529,7 +529,7 @@ Module AcadUtilsFunctions
 ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow((CDbl(dX1) - CDbl(dX2)), 2) + _
+        d = Math.Sqrt(Math.Pow((dX1 - dX2), 2) + _
         Math.Pow((dY1 - dY2), 2))
         Return d
     End Function
@@ -549,9 +549,9 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
         ByRef dX2 As Double, ByRef dY2 As Double, ByRef dZ2 As Double) As Double
         'Returns the 3D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2) + _
-        Math.Pow(CDbl(dZ1 - dZ2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2) + _
+        Math.Pow(dZ1 - dZ2, 2))
         Return d
     End Function
     Public Sub EraseBlockByLayer(ByRef cBlock As String, ByRef layername As String)
@@ -1170,8 +1170,8 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
   ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2))
         Return d
     End Function
     Public Function Dist2P _
@@ -1179,7 +1179,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
     ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow((CDbl(dX1) - CDbl(dX2)), 2) + _
+        d = Math.Sqrt(Math.Pow((dX1 - dX2), 2) + _
         Math.Pow((dY1 - dY2), 2))
         Return d
     End Function
@@ -1196,9 +1196,9 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
      ByRef dX2 As Double, ByRef dY2 As Double, ByRef dZ2 As Double) As Double
         'Returns the 3D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2) + _
-        Math.Pow(CDbl(dZ1 - dZ2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2) + _
+        Math.Pow(dZ1 - dZ2, 2))
         Return d
     End Function
 End Module
