@@ -1345,7 +1345,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     Dim oPntGr As PointGroup = TryCast(dbObject, PointGroup)
 
                     If Not oPntGr Is Nothing Then
-                        ReadPointsGroup = CType(oPntGr, Autodesk.Civil.DatabaseServices.PointGroup)
+                        ReadPointsGroup = oPntGr
                     End If
 
                 End If

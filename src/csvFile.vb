@@ -208,7 +208,7 @@ Public Class csvFile
             currentChar = Mid(source, numChar, 1)
             ' replace " with ""
             If currentChar = """" Then
-                dest = dest & CStr("""""")
+                dest = dest & """"""
             Else
                 dest = dest & currentChar
             End If

@@ -210,8 +210,8 @@ lSK1:
 
             ' Only a checked box is copied across. An unchecked box in step one leaves step
             ' three's own default in place.
-            If CBool(frmDisRegExport1.chkDoDIS.Checked) = True Then frmDisRegExport3.chkDIS.Checked = True
-            If CBool(frmDisRegExport1.chkDoREG.Checked) = True Then frmDisRegExport3.chkREG.Checked = True
+            If frmDisRegExport1.chkDoDIS.Checked = True Then frmDisRegExport3.chkDIS.Checked = True
+            If frmDisRegExport1.chkDoREG.Checked = True Then frmDisRegExport3.chkREG.Checked = True
 
             ' These run after the step-one boxes are copied. A kind with no selected items is
             ' therefore always unchecked, even if step one asked for it.
