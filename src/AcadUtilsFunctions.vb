@@ -559,8 +559,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim args(1) As TypedValue
             ' Group 2 is the block name and group 8 the layer, and both accept wildcards.
             ' SelectAll searches every layout, not only model space.
-            args(0) = New TypedValue(2, cBlock)
-            args(1) = New TypedValue(8, layername)
+            args(0) = New TypedValue(DxfCode.BlockName, cBlock)
+            args(1) = New TypedValue(DxfCode.LayerName, layername)
             Dim filter As New SelectionFilter(args)
             Dim pres As PromptSelectionResult = Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
             If pres.Status = PromptStatus.OK Then
@@ -584,8 +584,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
     Public Sub EraseByLayer(ByRef layername As String, Optional ByVal cEntType As String = "*")
         Try
             Dim args(1) As TypedValue
-            args(0) = New TypedValue(0, cEntType)
-            args(1) = New TypedValue(8, layername)
+            args(0) = New TypedValue(DxfCode.Start, cEntType)
+            args(1) = New TypedValue(DxfCode.LayerName, layername)
             Dim filter As New SelectionFilter(args)
             Dim pres As PromptSelectionResult = _
                 Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
@@ -614,8 +614,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
         ' Group 1001 matches entities carrying extended data under this application name. The name
         ' has to be in the RegApp table (see WriteRegApp) before any entity can carry data under
         ' it.
-        args(1) = New TypedValue(1001, xDataName)
-        args(0) = New TypedValue(0, cEntType)
+        args(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, xDataName)
+        args(0) = New TypedValue(DxfCode.Start, cEntType)
         Dim filter As New SelectionFilter(args)
         Dim pres As PromptSelectionResult = _
             Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
@@ -821,8 +821,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim args(1) As TypedValue
             ' Group 0 is the entity type, for example "LINE" or "LWPOLYLINE", and group 8 is the
             ' layer. Both accept wildcards and comma-separated lists such as "LINE,ARC".
-            args(0) = New TypedValue(0, ObjName)
-            args(1) = New TypedValue(8, ClayName)
+            args(0) = New TypedValue(DxfCode.Start, ObjName)
+            args(1) = New TypedValue(DxfCode.LayerName, ClayName)
             Dim filter As New SelectionFilter(args)
             Dim options As New PromptSelectionOptions
             options.MessageForAdding = cMessage
@@ -854,9 +854,9 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             ' Group 0 "INSERT" limits the set to block references, and group 2 filters by block
             ' name. A dynamic block reference whose properties were changed points to an anonymous
             ' "*U" block and may not match its visible name.
-            args(0) = New TypedValue(0, "INSERT")
-            args(1) = New TypedValue(2, BlockName)
-            args(2) = New TypedValue(8, ClayName)
+            args(0) = New TypedValue(DxfCode.Start, "INSERT")
+            args(1) = New TypedValue(DxfCode.BlockName, BlockName)
+            args(2) = New TypedValue(DxfCode.LayerName, ClayName)
             Dim filter As New SelectionFilter(args)
             Dim options As New PromptSelectionOptions
             options.MessageForAdding = cMessage
