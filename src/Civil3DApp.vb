@@ -324,7 +324,7 @@ Public Class Civil3DApp
                                     ' entries that are still to be checked.
                                     For nn As Integer = acSurface.BoundariesDefinition.Count - 1 To 0 Step -1
 
-                                        If (acSurface.BoundariesDefinition(nn).BoundaryType = 1) Then
+                                        If (acSurface.BoundariesDefinition(nn).BoundaryType = Autodesk.Civil.SurfaceBoundaryType.Show) Then
 
                                             acSurface.BoundariesDefinition.RemoveAt(nn)
                                             nrem = nrem + 1
