@@ -87,31 +87,31 @@ Module AcadUtilsFunctions
     ''' π.
     ''' </summary>
     Public Function fGrad2Rrad(ByVal dGrad As Double) As Double
-        Return CDbl(dGrad * (Math.Atan(1) * 4) / 180)
+        Return dGrad * (Math.Atan(1) * 4) / 180
     End Function
     ''' <summary>
     ''' Inverse of fGrad2Rrad: π/2 gives 90.
     ''' </summary>
     Public Function fRad2Grad(ByVal dRad As Double) As Double
-        Return CDbl(dRad * 180 / (Math.Atan(1) * 4))
+        Return dRad * 180 / (Math.Atan(1) * 4)
     End Function
     Public Function dPi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4)))
+        Return ((Math.Atan(1) * 4))
     End Function
     ''' <summary>
     ''' Same value as dPi_val.
     ''' </summary>
     Public Function d1Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4)))
+        Return ((Math.Atan(1) * 4))
     End Function
     Public Function d2Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 8)))
+        Return ((Math.Atan(1) * 8))
     End Function
     ''' <summary>
     ''' π/2, about 1.5708.
     ''' </summary>
     Public Function d05Pi_val() As Double
-        Return CDbl(((Math.Atan(1) * 4) / 2))
+        Return ((Math.Atan(1) * 4) / 2)
     End Function
     ''' <summary>
     ''' The new layer is a copy of the record of the layer the entity oId sits on, so only the name
@@ -520,8 +520,8 @@ Module AcadUtilsFunctions
   ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2))
         Return d
     End Function
     Public Function Dst2P _
@@ -529,7 +529,7 @@ Module AcadUtilsFunctions
 ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow((CDbl(dX1) - CDbl(dX2)), 2) + _
+        d = Math.Sqrt(Math.Pow((dX1 - dX2), 2) + _
         Math.Pow((dY1 - dY2), 2))
         Return d
     End Function
@@ -549,9 +549,9 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
         ByRef dX2 As Double, ByRef dY2 As Double, ByRef dZ2 As Double) As Double
         'Returns the 3D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2) + _
-        Math.Pow(CDbl(dZ1 - dZ2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2) + _
+        Math.Pow(dZ1 - dZ2, 2))
         Return d
     End Function
     Public Sub EraseBlockByLayer(ByRef cBlock As String, ByRef layername As String)
@@ -559,8 +559,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim args(1) As TypedValue
             ' Group 2 is the block name and group 8 the layer, and both accept wildcards.
             ' SelectAll searches every layout, not only model space.
-            args(0) = New TypedValue(2, cBlock)
-            args(1) = New TypedValue(8, layername)
+            args(0) = New TypedValue(DxfCode.BlockName, cBlock)
+            args(1) = New TypedValue(DxfCode.LayerName, layername)
             Dim filter As New SelectionFilter(args)
             Dim pres As PromptSelectionResult = Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
             If pres.Status = PromptStatus.OK Then
@@ -584,8 +584,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
     Public Sub EraseByLayer(ByRef layername As String, Optional ByVal cEntType As String = "*")
         Try
             Dim args(1) As TypedValue
-            args(0) = New TypedValue(0, cEntType)
-            args(1) = New TypedValue(8, layername)
+            args(0) = New TypedValue(DxfCode.Start, cEntType)
+            args(1) = New TypedValue(DxfCode.LayerName, layername)
             Dim filter As New SelectionFilter(args)
             Dim pres As PromptSelectionResult = _
                 Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
@@ -614,8 +614,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
         ' Group 1001 matches entities carrying extended data under this application name. The name
         ' has to be in the RegApp table (see WriteRegApp) before any entity can carry data under
         ' it.
-        args(1) = New TypedValue(1001, xDataName)
-        args(0) = New TypedValue(0, cEntType)
+        args(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, xDataName)
+        args(0) = New TypedValue(DxfCode.Start, cEntType)
         Dim filter As New SelectionFilter(args)
         Dim pres As PromptSelectionResult = _
             Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
@@ -623,15 +623,15 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim ids() As ObjectId = pres.Value.GetObjectIds
             Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
             Dim tr As Transaction = Nothing
-            Dim bCandel As Boolean = False
+            Dim bNewTrans As Boolean = False
             Try
-                acd.GetTransaction(tr, bCandel)
-                Using If(bCandel, tr, Nothing)
+                acd.GetTransaction(tr, bNewTrans)
+                Using If(bNewTrans, tr, Nothing)
                     For Each oId As ObjectId In ids
                         Dim ent As Entity = tr.GetObject(oId, OpenMode.ForWrite, True)
                         ent.Erase(True)
                     Next
-                    If bCandel Then
+                    If bNewTrans Then
                         tr.Commit()
                     End If
                 End Using
@@ -646,10 +646,10 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
     Public Sub AddTextStyle()
         Dim db As Database = Application.DocumentManager.MdiActiveDocument.Database
         Dim tr As Transaction = Nothing
-        Dim bCandel As Boolean = False
+        Dim bNewTrans As Boolean = False
         Try
-            acd.GetTransaction(tr, bCandel)
-            Using If(bCandel, tr, Nothing)
+            acd.GetTransaction(tr, bNewTrans)
+            Using If(bNewTrans, tr, Nothing)
                 Dim cTextStyleName As String = "Civil3dIL_simhebFont"
                 Dim mTextStyleTbl As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite, False)
                 ' An existing style of this name is left unchanged.
@@ -668,7 +668,7 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
                     mTextStyleTbl.Add(oRecord)
                     tr.AddNewlyCreatedDBObject(oRecord, True)
                 End If
-                If bCandel Then
+                If bNewTrans Then
                     tr.Commit()
                 End If
             End Using
@@ -821,8 +821,8 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             Dim args(1) As TypedValue
             ' Group 0 is the entity type, for example "LINE" or "LWPOLYLINE", and group 8 is the
             ' layer. Both accept wildcards and comma-separated lists such as "LINE,ARC".
-            args(0) = New TypedValue(0, ObjName)
-            args(1) = New TypedValue(8, ClayName)
+            args(0) = New TypedValue(DxfCode.Start, ObjName)
+            args(1) = New TypedValue(DxfCode.LayerName, ClayName)
             Dim filter As New SelectionFilter(args)
             Dim options As New PromptSelectionOptions
             options.MessageForAdding = cMessage
@@ -854,9 +854,9 @@ ByRef dX2 As Double, ByRef dY2 As Double) As Double
             ' Group 0 "INSERT" limits the set to block references, and group 2 filters by block
             ' name. A dynamic block reference whose properties were changed points to an anonymous
             ' "*U" block and may not match its visible name.
-            args(0) = New TypedValue(0, "INSERT")
-            args(1) = New TypedValue(2, BlockName)
-            args(2) = New TypedValue(8, ClayName)
+            args(0) = New TypedValue(DxfCode.Start, "INSERT")
+            args(1) = New TypedValue(DxfCode.BlockName, BlockName)
+            args(2) = New TypedValue(DxfCode.LayerName, ClayName)
             Dim filter As New SelectionFilter(args)
             Dim options As New PromptSelectionOptions
             options.MessageForAdding = cMessage
@@ -1141,10 +1141,10 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
             .GenerateLayout()
         End With
         Dim oTrans As Transaction = Nothing
-        Dim bCandel As Boolean = False
-        acd.GetTransaction(oTrans, bCandel)
+        Dim bNewTrans As Boolean = False
+        acd.GetTransaction(oTrans, bNewTrans)
         Try
-            Using If(bCandel, oTrans, Nothing)
+            Using If(bNewTrans, oTrans, Nothing)
 
                 Dim bt As BlockTable = oTrans.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
                 Using btr As BlockTableRecord = oTrans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -1152,7 +1152,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
                     oTrans.AddNewlyCreatedDBObject(oTable, True)
                 End Using
 
-                If bCandel Then oTrans.Commit()
+                If bNewTrans Then oTrans.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
@@ -1170,8 +1170,8 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
   ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2))
         Return d
     End Function
     Public Function Dist2P _
@@ -1179,7 +1179,7 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
     ByRef dX2 As Double, ByRef dY2 As Double) As Double
         'Returns the 2D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow((CDbl(dX1) - CDbl(dX2)), 2) + _
+        d = Math.Sqrt(Math.Pow((dX1 - dX2), 2) + _
         Math.Pow((dY1 - dY2), 2))
         Return d
     End Function
@@ -1196,9 +1196,9 @@ Optional ByVal bClosed As Boolean = False, Optional ByVal cLayer As String = "",
      ByRef dX2 As Double, ByRef dY2 As Double, ByRef dZ2 As Double) As Double
         'Returns the 3D distance between two points
         Dim d As Double
-        d = Math.Sqrt(Math.Pow(CDbl(dX1 - dX2), 2) + _
-        Math.Pow(CDbl(dY1 - dY2), 2) + _
-        Math.Pow(CDbl(dZ1 - dZ2), 2))
+        d = Math.Sqrt(Math.Pow(dX1 - dX2, 2) + _
+        Math.Pow(dY1 - dY2, 2) + _
+        Math.Pow(dZ1 - dZ2, 2))
         Return d
     End Function
 End Module

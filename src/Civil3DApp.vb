@@ -324,7 +324,7 @@ Public Class Civil3DApp
                                     ' entries that are still to be checked.
                                     For nn As Integer = acSurface.BoundariesDefinition.Count - 1 To 0 Step -1
 
-                                        If (acSurface.BoundariesDefinition(nn).BoundaryType = 1) Then
+                                        If (acSurface.BoundariesDefinition(nn).BoundaryType = Autodesk.Civil.SurfaceBoundaryType.Show) Then
 
                                             acSurface.BoundariesDefinition.RemoveAt(nn)
                                             nrem = nrem + 1
@@ -794,7 +794,7 @@ Public Class Civil3DApp
     ''' Lists the profiles of the alignment named sAliName, ignoring case. If several alignments
     ''' match, the profiles of all of them are added.
     ''' </summary>
-    Public Shared Sub fpstringofilesComboList(ByVal sAliName As String, ByRef combo As ComboBox)
+    Public Shared Sub fProfilesComboList(ByVal sAliName As String, ByRef combo As ComboBox)
 
         combo.Items.Clear()
         Dim prId As ObjectId = ObjectId.Null
@@ -852,7 +852,7 @@ Public Class Civil3DApp
 
     End Sub
 
-    Public Shared Sub fpstringofilesComboList(ByVal sAliName As String, ByRef combo As ListBox)
+    Public Shared Sub fProfilesComboList(ByVal sAliName As String, ByRef combo As ListBox)
 
         combo.Items.Clear()
         Dim prId As ObjectId = ObjectId.Null
@@ -1345,7 +1345,7 @@ Autodesk.Civil.VolumeUnitType.CubicMeter
                     Dim oPntGr As PointGroup = TryCast(dbObject, PointGroup)
 
                     If Not oPntGr Is Nothing Then
-                        ReadPointsGroup = CType(oPntGr, Autodesk.Civil.DatabaseServices.PointGroup)
+                        ReadPointsGroup = oPntGr
                     End If
 
                 End If
