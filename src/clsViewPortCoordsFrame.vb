@@ -41,8 +41,8 @@ Public Class clsViewPortCoordsFrame
         Try
 
             Dim xtypedarray(1) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-            xtypedarray(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(0, "*")
-            xtypedarray(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, "RDVVPGRID")
+            xtypedarray(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(DxfCode.Start, "*")
+            xtypedarray(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "RDVVPGRID")
             Dim acSlctrfilter = New Autodesk.AutoCAD.EditorInput.SelectionFilter(xtypedarray)
             Dim SSPrompt As PromptSelectionResult
 
@@ -91,8 +91,8 @@ Public Class clsViewPortCoordsFrame
         ' entity.
         AcadUtilsFunctions.WriteRegApp("RDVVPGRID")
         _xdata = New ResultBuffer()
-        _xdata.Add(New TypedValue(1001, "RDVVPGRID"))
-        _xdata.Add(New TypedValue(1000, oVp.Handle.ToString))
+        _xdata.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVVPGRID"))
+        _xdata.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, oVp.Handle.ToString))
 
 
         ' get the localised layer for paperSpace coord frame
@@ -337,7 +337,7 @@ Public Class clsViewPortCoordsFrame
                 For Each xLine As Autodesk.AutoCAD.DatabaseServices.Line In blineListH ' loop the vertical lines create intersection marker
                     For Each yline As Autodesk.AutoCAD.DatabaseServices.Line In blineListV '
                         Dim ptList As New Point3dCollection
-                        yline.IntersectWith(xLine, 0, ptList, Nothing, Nothing)
+                        yline.IntersectWith(xLine, Intersect.OnBothOperands, ptList, Nothing, Nothing)
                         If ptList.Count > 0 Then
 
                             For Each pt In ptList
@@ -411,8 +411,8 @@ Public Class clsViewPortCoordsFrame
                 myLine = New Autodesk.AutoCAD.DatabaseServices.Line(po2, ptOut)
             End If
 
-            ' 0 is OnBothOperands, so only a real crossing of the frame counts.
-            myLine.IntersectWith(OutPline, 0, ptCol, Nothing, Nothing)
+            ' With OnBothOperands only a real crossing of the frame counts.
+            myLine.IntersectWith(OutPline, Intersect.OnBothOperands, ptCol, Nothing, Nothing)
             If ptCol.Count > 0 Then
 
                 ptOut = ptCol(0)
