@@ -37,7 +37,7 @@ Public Class clsViewPortCoordsFrame
     Private OutPline As Polyline2d = Nothing
     Private _xdata As New ResultBuffer()
 
-    Private Sub DeleteByXData(ByRef cCorrName As String)
+    Private Sub DeleteByXData(ByRef cHandle As String)
         Try
 
             Dim xtypedarray(1) As Autodesk.AutoCAD.DatabaseServices.TypedValue
@@ -66,7 +66,7 @@ Public Class clsViewPortCoordsFrame
                     ent = tm.GetObject(aid, OpenMode.ForWrite, True)
                     ' Index 0 is the 1001 application name, so index 1 is the viewport handle
                     ' string added to _xdata. Only entities tagged for this viewport are erased.
-                    If ent.XData.AsArray(1).Value = cCorrName Then
+                    If ent.XData.AsArray(1).Value = cHandle Then
                         ent.Erase(True)
                     End If
                 Next
