@@ -498,11 +498,11 @@ Public Class clsViewPortCoordsFrame
         Dim ptvCPt As Point3d = pVp.CenterPoint
         Dim dvAngle As Double = -(pVp.TwistAngle)
         Dim dvViewHeight As Double = pVp.ViewHeight
-        Dim dvViewWidth As Double = pVp.Height
-        Dim dvActHeight As Double = pVp.Width
+        Dim dvVpHeight As Double = pVp.Height
+        Dim dvVpWidth As Double = pVp.Width
         ' Model units per paper unit vertically. For example, a view height of 500 in a viewport
         ' 100 high gives 5.
-        Dim vMscaleFac As Double = dvViewHeight / dvViewWidth
+        Dim vMscaleFac As Double = dvViewHeight / dvVpHeight
         Dim vncpDvcr As Double = pVp.LensLength
         ' We need to form a coordinate system (WCS) based
         ' on the view direction
@@ -579,7 +579,7 @@ Public Class clsViewPortCoordsFrame
 
             '  Distance from Front Clipping plane to camera/viewpoint
             '  cp = location of front clipping plane = distance to viewpoint - front clipping
-            Dim dvRatio As Double = dvActHeight / dvViewWidth
+            Dim dvRatio As Double = dvVpWidth / dvVpHeight
 
             Dim sn As Double = dvViewHeight * vncpDvcr * Math.Sqrt(1 + dvRatio * dvRatio) * 0.023809523809523808
 
