@@ -503,7 +503,7 @@ Public Class clsViewPortCoordsFrame
         ' Model units per paper unit vertically. For example, a view height of 500 in a viewport
         ' 100 high gives 5.
         Dim vMscaleFac As Double = dvViewHeight / dvVpHeight
-        Dim vncpDvcr As Double = pVp.LensLength
+        Dim dvLensLength As Double = pVp.LensLength
         ' We need to form a coordinate system (WCS) based
         ' on the view direction
 
@@ -581,7 +581,7 @@ Public Class clsViewPortCoordsFrame
             '  cp = location of front clipping plane = distance to viewpoint - front clipping
             Dim dvRatio As Double = dvVpWidth / dvVpHeight
 
-            Dim sn As Double = dvViewHeight * vncpDvcr * Math.Sqrt(1 + dvRatio * dvRatio) * 0.023809523809523808
+            Dim sn As Double = dvViewHeight * dvLensLength * Math.Sqrt(1 + dvRatio * dvRatio) * 0.023809523809523808
 
             Dim VideLen As Double = vdir.Length
             Dim cp As Double = VideLen - sn
