@@ -84,8 +84,8 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
             Dim values(1) As TypedValue
             ' "*" on the type code accepts every entity type; only the registered application name
             ' narrows the selection.
-            values(0) = New TypedValue(CInt(DxfCode.Start), "*")
-            values(1) = New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "RDVTINGRIDVOL")
+            values(0) = New TypedValue(DxfCode.Start, "*")
+            values(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVTINGRIDVOL")
             Dim filter As New SelectionFilter(values)
             Dim res As PromptSelectionResult = acApp.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
 

@@ -84,8 +84,8 @@ Partial Friend Class frmVolumeSurface_TRIANGLE_Report
     ''' </summary>
     Private Sub DeleteByXData(ByVal cName As String)
         Dim values(1) As TypedValue
-        values(0) = New TypedValue(CInt(DxfCode.Start), "*")
-        values(1) = New TypedValue(CInt(DxfCode.ExtendedDataRegAppName), "RDVTINTRIVOL")
+        values(0) = New TypedValue(DxfCode.Start, "*")
+        values(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVTINTRIVOL")
         Dim res As PromptSelectionResult = acApp.DocumentManager.MdiActiveDocument.Editor.SelectAll(New SelectionFilter(values))
         If res.Status <> PromptStatus.OK Then Exit Sub
         Using tm As Transaction = acd.tm.StartTransaction()
