@@ -481,7 +481,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
     Private Sub frmCompVolGrid_Load(eventSender As Object, eventArgs As EventArgs) Handles MyBase.Load
         '
         Me.comboTinVol.Items.Clear()
-        Civil3DApp.fFillSurfacesCombo(Me.comboTinVol, CType(3, Autodesk.Civil.SurfaceType))
+        Civil3DApp.fFillSurfacesCombo(Me.comboTinVol, Autodesk.Civil.SurfaceType.TinVolume)
         '
         If (comboTinVol.Text <> "") Then
             Dim cName As String = comboTinVol.Text
