@@ -121,7 +121,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         ' form still closes after CalcGrig even when something above failed.
         On Error Resume Next
         '
-        Dim cSurfName As String
+        Dim cLayer As String
         Dim sCellName As String
         Dim i As Short
         '
@@ -167,16 +167,16 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         '
         cLname = Module_UserInterfaseUtils.fGetTxtVal(Me.txtLayer.Text, "GridVolumeAnnotation")
         '
-        cSurfName = cLname
+        cLayer = cLname
         '
-        If Me.chkPrefix.Checked Then cSurfName = sCellName & "-" & cSurfName
+        If Me.chkPrefix.Checked Then cLayer = sCellName & "-" & cLayer
         '
         If Me.chkErase.Checked Then
             'delete all objects with xdata
             DeleteByXData(sCellName)
         End If
         '
-        CalcGrig(sCellName, pBase, dAng, dStepX, dStepY, cSurfName)
+        CalcGrig(sCellName, pBase, dAng, dStepX, dStepY, cLayer)
         '
         Me.Close()
     End Sub
