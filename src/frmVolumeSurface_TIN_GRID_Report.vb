@@ -122,7 +122,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         On Error Resume Next
         '
         Dim cLayer As String
-        Dim sCellName As String
+        Dim sSurfName As String
         Dim i As Short
         '
         '
@@ -132,7 +132,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
             Exit Sub
         End If
 
-        sCellName = comboTinVol.Text
+        sSurfName = comboTinVol.Text
         '
         Dim pBase As Point3d
         Dim xVal As String
@@ -169,27 +169,27 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         '
         cLayer = cLname
         '
-        If Me.chkPrefix.Checked Then cLayer = sCellName & "-" & cLayer
+        If Me.chkPrefix.Checked Then cLayer = sSurfName & "-" & cLayer
         '
         If Me.chkErase.Checked Then
             'delete all objects with xdata
-            DeleteByXData(sCellName)
+            DeleteByXData(sSurfName)
         End If
         '
-        CalcGrig(sCellName, pBase, dAng, dStepX, dStepY, cLayer)
+        CalcGrig(sSurfName, pBase, dAng, dStepX, dStepY, cLayer)
         '
         Me.Close()
     End Sub
 
     ''' <summary>
     ''' Lays a grid from pBase at angle dAng with steps dStepX, dStepY over the TIN volume surface
-    ''' sCellName and annotates it on layer cLayer: grid lines with row letters and column numbers,
+    ''' sSurfName and annotates it on layer cLayer: grid lines with row letters and column numbers,
     ''' a node block per node (existing, design, difference), a cut/fill block per cell and the two
     ''' tables, all tagged with RDVTINGRIDVOL xdata holding the surface name.
     ''' </summary>
-    Private Sub CalcGrig(ByVal sCellName As String, ByVal pBase As Point3d, ByVal dAng As Double, ByVal dStepX As Double, ByVal dStepY As Double, ByVal cLayer As String)
+    Private Sub CalcGrig(ByVal sSurfName As String, ByVal pBase As Point3d, ByVal dAng As Double, ByVal dStepX As Double, ByVal dStepY As Double, ByVal cLayer As String)
         If dStepX <= 0 Or dStepY <= 0 Then Exit Sub
-        Dim oVolSurf As Autodesk.Civil.DatabaseServices.TinVolumeSurface = Civil3DApp.fOpenSurface(sCellName, OpenMode.ForRead)
+        Dim oVolSurf As Autodesk.Civil.DatabaseServices.TinVolumeSurface = Civil3DApp.fOpenSurface(sSurfName, OpenMode.ForRead)
         If oVolSurf Is Nothing Then Exit Sub
         Dim volprop As Autodesk.Civil.DatabaseServices.VolumeSurfaceProperties = oVolSurf.GetVolumeProperties()
         Dim surfBase As Autodesk.Civil.DatabaseServices.Surface = volprop.BaseSurface.GetObject(OpenMode.ForRead)
@@ -267,7 +267,7 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim bCellID As ObjectId = CreateCellBlock()
         Dim bNodeID As ObjectId = CreateDifferenceBlock()
         Dim bLineID As ObjectId = CreateGridLinesEndAnnotationBlock()
-        Dim _xdata As New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVTINGRIDVOL"), New TypedValue(DxfCode.ExtendedDataAsciiString, sCellName))
+        Dim _xdata As New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVTINGRIDVOL"), New TypedValue(DxfCode.ExtendedDataAsciiString, sSurfName))
         '
         Using tm As Transaction = acd.tm.StartTransaction
             Dim btbl As BlockTable = tm.GetObject(acd.db.BlockTableId, OpenMode.ForRead)
@@ -299,8 +299,8 @@ Partial Friend Class frmVolumeSurface_TIN_GRID_Report
         Dim dScale As Double = Civil3DApp.g_Scale
         Dim oTablePo As New Point3d(oExt.MaxPoint.X + 20 * dScale, oExt.MaxPoint.Y, 0)
         Dim dWidth As Double = 0
-        If chkDrawPointsTable.Checked Then dWidth = DrawNodesTable(sCellName, NodeList, oTablePo, dScale, _xdata) + 10 * dScale
-        If chkDrawGridTable.Checked Then DrawGridTable(sCellName, CellList, New Point3d(oTablePo.X + dWidth, oTablePo.Y, 0), dScale, _xdata)
+        If chkDrawPointsTable.Checked Then dWidth = DrawNodesTable(sSurfName, NodeList, oTablePo, dScale, _xdata) + 10 * dScale
+        If chkDrawGridTable.Checked Then DrawGridTable(sSurfName, CellList, New Point3d(oTablePo.X + dWidth, oTablePo.Y, 0), dScale, _xdata)
         Report_in_work = False
     End Sub
 
