@@ -37,12 +37,12 @@ Public Class clsViewPortCoordsFrame
     Private OutPline As Polyline2d = Nothing
     Private _xdata As New ResultBuffer()
 
-    Private Sub DeleteByXData(ByRef cCorrName As String)
+    Private Sub DeleteByXData(ByRef cHandle As String)
         Try
 
             Dim xtypedarray(1) As Autodesk.AutoCAD.DatabaseServices.TypedValue
-            xtypedarray(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(0, "*")
-            xtypedarray(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(1001, "RDVVPGRID")
+            xtypedarray(0) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(DxfCode.Start, "*")
+            xtypedarray(1) = New Autodesk.AutoCAD.DatabaseServices.TypedValue(DxfCode.ExtendedDataRegAppName, "RDVVPGRID")
             Dim acSlctrfilter = New Autodesk.AutoCAD.EditorInput.SelectionFilter(xtypedarray)
             Dim SSPrompt As PromptSelectionResult
 
@@ -66,7 +66,7 @@ Public Class clsViewPortCoordsFrame
                     ent = tm.GetObject(aid, OpenMode.ForWrite, True)
                     ' Index 0 is the 1001 application name, so index 1 is the viewport handle
                     ' string added to _xdata. Only entities tagged for this viewport are erased.
-                    If ent.XData.AsArray(1).Value = cCorrName Then
+                    If ent.XData.AsArray(1).Value = cHandle Then
                         ent.Erase(True)
                     End If
                 Next
@@ -91,8 +91,8 @@ Public Class clsViewPortCoordsFrame
         ' entity.
         AcadUtilsFunctions.WriteRegApp("RDVVPGRID")
         _xdata = New ResultBuffer()
-        _xdata.Add(New TypedValue(1001, "RDVVPGRID"))
-        _xdata.Add(New TypedValue(1000, oVp.Handle.ToString))
+        _xdata.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVVPGRID"))
+        _xdata.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, oVp.Handle.ToString))
 
 
         ' get the localised layer for paperSpace coord frame
@@ -337,7 +337,7 @@ Public Class clsViewPortCoordsFrame
                 For Each xLine As Autodesk.AutoCAD.DatabaseServices.Line In blineListH ' loop the vertical lines create intersection marker
                     For Each yline As Autodesk.AutoCAD.DatabaseServices.Line In blineListV '
                         Dim ptList As New Point3dCollection
-                        yline.IntersectWith(xLine, 0, ptList, Nothing, Nothing)
+                        yline.IntersectWith(xLine, Intersect.OnBothOperands, ptList, Nothing, Nothing)
                         If ptList.Count > 0 Then
 
                             For Each pt In ptList
@@ -411,8 +411,8 @@ Public Class clsViewPortCoordsFrame
                 myLine = New Autodesk.AutoCAD.DatabaseServices.Line(po2, ptOut)
             End If
 
-            ' 0 is OnBothOperands, so only a real crossing of the frame counts.
-            myLine.IntersectWith(OutPline, 0, ptCol, Nothing, Nothing)
+            ' With OnBothOperands only a real crossing of the frame counts.
+            myLine.IntersectWith(OutPline, Intersect.OnBothOperands, ptCol, Nothing, Nothing)
             If ptCol.Count > 0 Then
 
                 ptOut = ptCol(0)
@@ -498,12 +498,12 @@ Public Class clsViewPortCoordsFrame
         Dim ptvCPt As Point3d = pVp.CenterPoint
         Dim dvAngle As Double = -(pVp.TwistAngle)
         Dim dvViewHeight As Double = pVp.ViewHeight
-        Dim dvViewWidth As Double = pVp.Height
-        Dim dvActHeight As Double = pVp.Width
+        Dim dvVpHeight As Double = pVp.Height
+        Dim dvVpWidth As Double = pVp.Width
         ' Model units per paper unit vertically. For example, a view height of 500 in a viewport
         ' 100 high gives 5.
-        Dim vMscaleFac As Double = dvViewHeight / dvViewWidth
-        Dim vncpDvcr As Double = pVp.LensLength
+        Dim vMscaleFac As Double = dvViewHeight / dvVpHeight
+        Dim dvLensLength As Double = pVp.LensLength
         ' We need to form a coordinate system (WCS) based
         ' on the view direction
 
@@ -579,9 +579,9 @@ Public Class clsViewPortCoordsFrame
 
             '  Distance from Front Clipping plane to camera/viewpoint
             '  cp = location of front clipping plane = distance to viewpoint - front clipping
-            Dim dvRatio As Double = dvActHeight / dvViewWidth
+            Dim dvRatio As Double = dvVpWidth / dvVpHeight
 
-            Dim sn As Double = dvViewHeight * vncpDvcr * Math.Sqrt(1 + dvRatio * dvRatio) * 0.023809523809523808
+            Dim sn As Double = dvViewHeight * dvLensLength * Math.Sqrt(1 + dvRatio * dvRatio) * 0.023809523809523808
 
             Dim VideLen As Double = vdir.Length
             Dim cp As Double = VideLen - sn
