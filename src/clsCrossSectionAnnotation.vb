@@ -125,7 +125,7 @@ Partial Public Class clsCrossSectionAnnotation
 	Private Function AnnotateSection(ByRef oSecView As SectionView, ByRef tm As Transaction, ByRef btr As BlockTableRecord) As Boolean
 		''
 		Dim oSasam As SampleLine = Nothing
-		Dim oBaseLine As AppliedAssembly = Nothing
+		Dim oAppli As AppliedAssembly = Nothing
 		Dim dStation As Double = 0.0
 
 		' Only views whose parent is a sample line are annotated. For any other parent nothing is
@@ -134,12 +134,12 @@ Partial Public Class clsCrossSectionAnnotation
 		If oSasam IsNot Nothing Then
 
 			''
-			Dim SLG_ID As ObjectId = Nothing
-			Dim LinkName As String = ""
+			Dim Al_ID As ObjectId = Nothing
+			Dim cAlignment_name As String = ""
 
-			' Returns ObjectId.Null and leaves LinkName empty when no alignment owns the sample
+			' Returns ObjectId.Null and leaves cAlignment_name empty when no alignment owns the sample
 			' line group.
-			SLG_ID = GetAlignmentIDBySLG_ID(oSasam.GroupId, LinkName)
+			Al_ID = GetAlignmentIDBySLG_ID(oSasam.GroupId, cAlignment_name)
 
 			''
 			dStation = oSasam.Station
@@ -149,7 +149,7 @@ Partial Public Class clsCrossSectionAnnotation
 
 			''
 			For Each SectionID As ObjectId In oSassecs
-				WorkWithSection(SectionID, tm, btr, dStation, SLG_ID, oBaseLine, oSecView)
+				WorkWithSection(SectionID, tm, btr, dStation, Al_ID, oAppli, oSecView)
 
 			Next
 
