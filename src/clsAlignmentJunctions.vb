@@ -491,10 +491,10 @@ Public Class clsAlignmentJunctions
                     ' AddFlag both conditions hold.
                     Dim i As Integer = listTags.BinarySearch(adef.Tag)
                     If i >= 0 Then
-                        CType(aref, DBText).TextString = listValues(i)
+                        aref.TextString = listValues(i)
                         ' The text is centred, so its geometry must be recomputed after the string
                         ' changes.
-                        CType(aref, DBText).AdjustAlignment(db)
+                        aref.AdjustAlignment(db)
                     End If
                 End If
             End If
