@@ -1041,17 +1041,17 @@ Friend Class frmObj2Sections
                 Try
                     ' False keeps the closest point on the polyline without extending it, so
                     ' points past either end snap to that end.
-                    ClosestPoint3d = CType(oPline2d, adb.Curve).GetClosestPointTo(oPoint3df, False)
-                    currentDistance_ = CType(-999.0, Double)
-                    currentDistance_ = CType(oPline2d, adb.Curve).GetDistAtPoint(ClosestPoint3d)
+                    ClosestPoint3d = oPline2d.GetClosestPointTo(oPoint3df, False)
+                    currentDistance_ = -999.0
+                    currentDistance_ = oPline2d.GetDistAtPoint(ClosestPoint3d)
 
                     ' -999 is a sentinel; a real distance of exactly -999 is also treated as no
                     ' result.
-                    If (currentDistance_ <> CType(-999.0, Double)) Then
-                        offsetCorrection = CType(currentDistance_ + distance, Double)
+                    If (currentDistance_ <> -999.0) Then
+                        offsetCorrection = currentDistance_ + distance
                         ' The plan point's own Z stays only if no section below yields an
                         ' elevation.
-                        elevationCorrection = CType(oPoint3df.Z, Double)
+                        elevationCorrection = oPoint3df.Z
 
                         Dim highestElevation As Double = 10000
                         Dim lowestElevation As Double = -10000
@@ -1133,7 +1133,7 @@ Friend Class frmObj2Sections
 
                     ' -999 is a sentinel; a real station of exactly -999 is skipped.
                     If (currentDistance_ <> -999.0) Then
-                        elevationCorrection = CType(oPoint3df.Z, Double)
+                        elevationCorrection = oPoint3df.Z
 
                         ' Get all Profile
                         For Each profID As Object In oAli.GetProfileIds
