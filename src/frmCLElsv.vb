@@ -238,7 +238,7 @@ NextAlignment:
 		Dim PntToStation As Double = dTextSize * Civil3DApp.g_Scale()
         For dStation = dStationStart To dStationEnd Step dIncrement
             Try
-                oAlignment.PointLocation(dStation, CDbl(PntToStation), 0.01, dPx, dPy, dAzm)
+                oAlignment.PointLocation(dStation, PntToStation, 0.01, dPx, dPy, dAzm)
             Catch Exception As Autodesk.Civil.CivilException
             Catch Exception As Autodesk.AutoCAD.Runtime.Exception
                 GoTo NextStation
