@@ -68,8 +68,8 @@ Public Class frmFastProfiles
         Dim ProfSetting As SettingsProfile = doc.Settings.GetSettings(Of SettingsProfile)()
         Dim ProfViewSetting As SettingsProfileView = doc.Settings.GetSettings(Of SettingsProfileView)()
 
-        Dim StandardProfileStyle As String = CStr(ProfSetting.StyleSettings.ProfileStyle.Value)
-        Dim StandardProfileLabelSet As String = CStr(ProfSetting.StyleSettings.ProfileLabelSet.Value)
+        Dim StandardProfileStyle As String = ProfSetting.StyleSettings.ProfileStyle.Value
+        Dim StandardProfileLabelSet As String = ProfSetting.StyleSettings.ProfileLabelSet.Value
 
         Dim tr As Transaction = Nothing
         Dim Started As Boolean = False
