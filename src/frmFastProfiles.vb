@@ -55,7 +55,7 @@ Public Class frmFastProfiles
 
         Dim SourceSurface As Autodesk.Civil.DatabaseServices.Surface
 
-        SourceSurface = Civil3DApp.fOpenSurface(ComboSurf.Text, 0)
+        SourceSurface = Civil3DApp.fOpenSurface(ComboSurf.Text, OpenMode.ForRead)
 
         If SourceSurface Is Nothing Then
             MsgBox("Can't read " + ComboSurf.Text + " surface", 0, Me.Text)
@@ -78,7 +78,7 @@ Public Class frmFastProfiles
             ' Alignments are processed in list order, so the first checked one sits at the picked
             ' point and later ones stack above it.
             For i As Integer = 0 To lstBox1.CheckedIndices.Count - 1
-                Dim SourceAlign As Alignment = Civil3DApp.fReadAlignment(lstBox1.CheckedItems(i).ToString, 0)
+                Dim SourceAlign As Alignment = Civil3DApp.fReadAlignment(lstBox1.CheckedItems(i).ToString, OpenMode.ForRead)
 
                 Dim acObjId As ObjectId = Autodesk.Civil.DatabaseServices.Profile.CreateFromSurface(SourceSurface.Name + "1", _
                                                       SourceAlign.ObjectId, SourceSurface.ObjectId, AcadUtilsFunctions.GetCurrentLayerID(), ProfSetting.StyleSettings.ProfileStyleId.Value, _
