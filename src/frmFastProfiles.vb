@@ -29,12 +29,12 @@ Public Class frmFastProfiles
 
         ' Both checks run before the form hides, so the user can still correct the selection.
         If lstBox1.CheckedIndices.Count <= 0 Then
-            MsgBox("Nothing selected", 0, Me.Text)
+            MsgBox("Nothing selected", MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub
         End If
 
         If ComboSurf.Text = "" Then
-            MsgBox("Select Surface first", 0, Me.Text)
+            MsgBox("Select Surface first", MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub
         End If
 
@@ -58,7 +58,7 @@ Public Class frmFastProfiles
         SourceSurface = Civil3DApp.fOpenSurface(ComboSurf.Text, OpenMode.ForRead)
 
         If SourceSurface Is Nothing Then
-            MsgBox("Can't read " + ComboSurf.Text + " surface", 0, Me.Text)
+            MsgBox("Can't read " + ComboSurf.Text + " surface", MsgBoxStyle.OkOnly, Me.Text)
             Me.Show()
             Exit Sub
         End If
