@@ -480,7 +480,7 @@ Friend Class frmObj2Sections
                         bProcess = True
                     ElseIf chkUserElevationSection.Checked Then
                         Dim dUserElev As Double = 0.0
-                        Dim dParsedFlag As Double = -Double.TryParse(tb_UserElevationSection.Text, dUserElev)
+                        Double.TryParse(tb_UserElevationSection.Text, dUserElev)
                         dOvlElev = dUserElev
                         bProcess = True
                     End If
