@@ -102,9 +102,9 @@ Friend Class frmPLine2Plof
 
             ' The polyline handle is used as the profile name, so each polyline gets its own
             ' profile.
-            Dim oPloboId As ObjectId = Profile.CreateByLayout(opline.Handle.ToString, oAlign.ObjectId,
+            Dim oProfId As ObjectId = Profile.CreateByLayout(opline.Handle.ToString, oAlign.ObjectId,
                                                               GetCurrentLayerID, pSettings.StyleSettings.ProfileStyleId.Value, pSettings.StyleSettings.ProfileLabelSetId.Value)
-            Dim oProf As Profile = tm.GetObject(oPloboId, OpenMode.ForWrite)
+            Dim oProf As Profile = tm.GetObject(oProfId, OpenMode.ForWrite)
             Dim outStartStation As Double = 0.0, outStartOffset As Double = 0.0
             ' Keyed by station, so tangents always run in increasing station whichever way the
             ' polyline was drawn. Add throws on a repeated station; that point is skipped and the
