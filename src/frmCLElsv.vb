@@ -172,8 +172,8 @@ Friend Class frmCLElsv
                     oNode.Expand()
                     For Each oProfId In oAlignment.GetProfileIds
                         Dim oLSId As ObjectId = oProfId
-                        Dim oLSetting As Autodesk.Civil.DatabaseServices.Profile = TryCast(oLSId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Profile)
-                        oNode.Nodes.Add(oLSetting.Name & oLSetting.Handle.ToString, oLSetting.Name).Tag = "LS"
+                        Dim oProfile As Autodesk.Civil.DatabaseServices.Profile = TryCast(oLSId.GetObject(OpenMode.ForRead), Autodesk.Civil.DatabaseServices.Profile)
+                        oNode.Nodes.Add(oProfile.Name & oProfile.Handle.ToString, oProfile.Name).Tag = "LS"
                     Next
                     oNode.Expand()
 NextAlignment:
