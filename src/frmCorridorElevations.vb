@@ -140,8 +140,8 @@ Friend Class frmCorridorElevations
             End If
 
             Using If(bStartedTr, tr, Nothing)
-                Dim btPaperSpace As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
-                Using btrPaperSpace As BlockTableRecord = tr.GetObject(btPaperSpace(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim bt As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
+                Using btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
                     Dim oCivDoc As CivilDocument = CivilApplication.ActiveDocument
                     Dim coColl As CorridorCollection = oCivDoc.CorridorCollection
@@ -172,7 +172,7 @@ Friend Class frmCorridorElevations
                                         ' applied assembly at that station.
                                         Dim iStation As Integer = Array.IndexOf(stations, dStation)
                                         Dim oAss As AppliedAssembly = oBaReg.AppliedAssemblies.Item(iStation)
-                                        OneSection_new(tr, btrPaperSpace, cCorrName, oAli, oBline, oAss, dStation, cIncLink, cExcLink, cLayer, dTH)
+                                        OneSection_new(tr, btr, cCorrName, oAli, oBline, oAss, dStation, cIncLink, cExcLink, cLayer, dTH)
 
                                         oAss.Dispose()
                                     Next
