@@ -375,14 +375,14 @@ Friend Class frmCorridorElevations
 
                         ' The label sits at the point's elevation, and its text is that elevation
                         ' to two decimals.
-                        Dim oPline As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
+                        Dim ptLabel As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
 
                         Dim T1 As DBText = New DBText()
                         T1.TextString = SecPoints(nSh).dZ.ToString("0.00")
-                        T1.Position = oPline
+                        T1.Position = ptLabel
                         T1.HorizontalMode = TextHorizontalMode.TextMid
                         T1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        T1.AlignmentPoint = oPline
+                        T1.AlignmentPoint = ptLabel
                         T1.Layer = sLayer
                         T1.Height = dScale * dTH
                         T1.Rotation = dAng
@@ -425,14 +425,14 @@ Friend Class frmCorridorElevations
 
                         oali.PointLocation(dStation, dPOF, dX, dY)
 
-                        Dim oPline As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
+                        Dim ptLabel As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
 
                         Dim T1 As DBText = New DBText()
                         T1.TextString = SecPoints(nSh).dZ.ToString("0.00")
-                        T1.Position = oPline
+                        T1.Position = ptLabel
                         T1.HorizontalMode = TextHorizontalMode.TextMid
                         T1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        T1.AlignmentPoint = oPline
+                        T1.AlignmentPoint = ptLabel
                         T1.Layer = sLayer
                         T1.Height = dScale * dTH
                         T1.Rotation = dAng
