@@ -131,7 +131,7 @@ Friend Class frmObj2Sections
         End If
     End Sub
 
-    Private Sub chkObjectElevation_CheckedChanged(sender As Object, e As EventArgs) Handles chkProfileElevation.CheckedChanged
+    Private Sub chkProfileElevation_CheckedChanged(sender As Object, e As EventArgs) Handles chkProfileElevation.CheckedChanged
 
         If chkProfileElevation.Checked Then
             EnableProfileNames()
