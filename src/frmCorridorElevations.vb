@@ -140,8 +140,8 @@ Friend Class frmCorridorElevations
             End If
 
             Using If(bStartedTr, tr, Nothing)
-                Dim btPaperSpace As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
-                Using btrPaperSpace As BlockTableRecord = tr.GetObject(btPaperSpace(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                Dim bt As BlockTable = tr.GetObject(Application.DocumentManager.MdiActiveDocument.Database.BlockTableId, OpenMode.ForRead)
+                Using btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
                     Dim oCivDoc As CivilDocument = CivilApplication.ActiveDocument
                     Dim coColl As CorridorCollection = oCivDoc.CorridorCollection
@@ -172,7 +172,7 @@ Friend Class frmCorridorElevations
                                         ' applied assembly at that station.
                                         Dim iStation As Integer = Array.IndexOf(stations, dStation)
                                         Dim oAss As AppliedAssembly = oBaReg.AppliedAssemblies.Item(iStation)
-                                        OneSection_new(tr, btrPaperSpace, cCorrName, oAli, oBline, oAss, dStation, cIncLink, cExcLink, cLayer, dTH)
+                                        OneSection_new(tr, btr, cCorrName, oAli, oBline, oAss, dStation, cIncLink, cExcLink, cLayer, dTH)
 
                                         oAss.Dispose()
                                     Next
@@ -375,14 +375,14 @@ Friend Class frmCorridorElevations
 
                         ' The label sits at the point's elevation, and its text is that elevation
                         ' to two decimals.
-                        Dim oPline As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
+                        Dim ptLabel As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
 
                         Dim T1 As DBText = New DBText()
                         T1.TextString = SecPoints(nSh).dZ.ToString("0.00")
-                        T1.Position = oPline
+                        T1.Position = ptLabel
                         T1.HorizontalMode = TextHorizontalMode.TextMid
                         T1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        T1.AlignmentPoint = oPline
+                        T1.AlignmentPoint = ptLabel
                         T1.Layer = sLayer
                         T1.Height = dScale * dTH
                         T1.Rotation = dAng
@@ -425,14 +425,14 @@ Friend Class frmCorridorElevations
 
                         oali.PointLocation(dStation, dPOF, dX, dY)
 
-                        Dim oPline As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
+                        Dim ptLabel As Point3d = New Point3d(dX, dY, SecPoints(nSh).dZ)
 
                         Dim T1 As DBText = New DBText()
                         T1.TextString = SecPoints(nSh).dZ.ToString("0.00")
-                        T1.Position = oPline
+                        T1.Position = ptLabel
                         T1.HorizontalMode = TextHorizontalMode.TextMid
                         T1.VerticalMode = TextVerticalMode.TextVerticalMid
-                        T1.AlignmentPoint = oPline
+                        T1.AlignmentPoint = ptLabel
                         T1.Layer = sLayer
                         T1.Height = dScale * dTH
                         T1.Rotation = dAng

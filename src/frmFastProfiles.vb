@@ -29,12 +29,12 @@ Public Class frmFastProfiles
 
         ' Both checks run before the form hides, so the user can still correct the selection.
         If lstBox1.CheckedIndices.Count <= 0 Then
-            MsgBox("Nothing selected", 0, Me.Text)
+            MsgBox("Nothing selected", MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub
         End If
 
         If ComboSurf.Text = "" Then
-            MsgBox("Select Surface first", 0, Me.Text)
+            MsgBox("Select Surface first", MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub
         End If
 
@@ -55,10 +55,10 @@ Public Class frmFastProfiles
 
         Dim SourceSurface As Autodesk.Civil.DatabaseServices.Surface
 
-        SourceSurface = Civil3DApp.fOpenSurface(ComboSurf.Text, 0)
+        SourceSurface = Civil3DApp.fOpenSurface(ComboSurf.Text, OpenMode.ForRead)
 
         If SourceSurface Is Nothing Then
-            MsgBox("Can't read " + ComboSurf.Text + " surface", 0, Me.Text)
+            MsgBox("Can't read " + ComboSurf.Text + " surface", MsgBoxStyle.OkOnly, Me.Text)
             Me.Show()
             Exit Sub
         End If
@@ -68,8 +68,8 @@ Public Class frmFastProfiles
         Dim ProfSetting As SettingsProfile = doc.Settings.GetSettings(Of SettingsProfile)()
         Dim ProfViewSetting As SettingsProfileView = doc.Settings.GetSettings(Of SettingsProfileView)()
 
-        Dim StandardProfileStyle As String = CStr(ProfSetting.StyleSettings.ProfileStyle.Value)
-        Dim StandardProfileLabelSet As String = CStr(ProfSetting.StyleSettings.ProfileLabelSet.Value)
+        Dim StandardProfileStyle As String = ProfSetting.StyleSettings.ProfileStyle.Value
+        Dim StandardProfileLabelSet As String = ProfSetting.StyleSettings.ProfileLabelSet.Value
 
         Dim tr As Transaction = Nothing
         Dim Started As Boolean = False
@@ -78,7 +78,7 @@ Public Class frmFastProfiles
             ' Alignments are processed in list order, so the first checked one sits at the picked
             ' point and later ones stack above it.
             For i As Integer = 0 To lstBox1.CheckedIndices.Count - 1
-                Dim SourceAlign As Alignment = Civil3DApp.fReadAlignment(lstBox1.CheckedItems(i).ToString, 0)
+                Dim SourceAlign As Alignment = Civil3DApp.fReadAlignment(lstBox1.CheckedItems(i).ToString, OpenMode.ForRead)
 
                 Dim acObjId As ObjectId = Autodesk.Civil.DatabaseServices.Profile.CreateFromSurface(SourceSurface.Name + "1", _
                                                       SourceAlign.ObjectId, SourceSurface.ObjectId, AcadUtilsFunctions.GetCurrentLayerID(), ProfSetting.StyleSettings.ProfileStyleId.Value, _
