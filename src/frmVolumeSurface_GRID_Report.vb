@@ -721,23 +721,23 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 Exit Sub
             End If
 
-            Dim oTrans As BlockReference
+            Dim oBRef As BlockReference
 
             ' Every reference gets the same xdata buffer. DeleteByXData selects and matches on
             ' this on the next run.
-            oTrans = New BlockReference(oPo, bID)
-            oTrans.Rotation = dAng
-            oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-            oTrans.Layer = clayer
-            oTrans.XData = _xdata
+            oBRef = New BlockReference(oPo, bID)
+            oBRef.Rotation = dAng
+            oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+            oBRef.Layer = clayer
+            oBRef.XData = _xdata
 
-            btr.AppendEntity(oTrans)
-            tm.AddNewlyCreatedDBObject(oTrans, True)
+            btr.AppendEntity(oBRef)
+            tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
             'fill attributes
             Dim oBlkRec As BlockTableRecord
-            oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+            oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
             For Each oBtrId As ObjectId In oBlkRec
                 Dim oAttDef As AttributeDefinition
@@ -748,8 +748,8 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                     ' One attribute reference is built per definition. SetAttributeFromBlock
                     ' applies the insert's transform, and the position is transformed the same
                     ' way.
-                    oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                    oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                    oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                    oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                     If oAttRef.Tag = "POINTNUMB" Then
                         oAttRef.TextString = oNode.cRow & oNode.lCol.ToString
@@ -791,7 +791,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                         End If
                     End If
 
-                    oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                    oBRef.AttributeCollection.AppendAttribute(oAttRef)
                     tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                 End If
@@ -818,21 +818,21 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 Exit Sub
             End If
 
-            Dim oTrans As BlockReference
+            Dim oBRef As BlockReference
 
-            oTrans = New BlockReference(oPo, bID)
-            oTrans.Rotation = dAng
-            oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-            oTrans.Layer = clayer
-            oTrans.XData = _xdata
+            oBRef = New BlockReference(oPo, bID)
+            oBRef.Rotation = dAng
+            oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+            oBRef.Layer = clayer
+            oBRef.XData = _xdata
 
-            btr.AppendEntity(oTrans)
-            tm.AddNewlyCreatedDBObject(oTrans, True)
+            btr.AppendEntity(oBRef)
+            tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
             'fill attributes
             Dim oBlkRec As BlockTableRecord
-            oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+            oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
             For Each oBtrId As ObjectId In oBlkRec
                 Dim oAttDef As AttributeDefinition
@@ -840,8 +840,8 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                     oAttDef = oBtrId.GetObject(OpenMode.ForRead)
 
                     Dim oAttRef As New AttributeReference
-                    oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                    oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                    oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                    oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                     If oAttRef.Tag = "FILLVOLUME" Then
                         If oNode.dFill <> -999 Then
@@ -859,7 +859,7 @@ Partial Friend Class frmVolumeSurface_GRID_Report
 
                     End If
 
-                    oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                    oBRef.AttributeCollection.AppendAttribute(oAttRef)
                     tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                 End If
@@ -1312,21 +1312,21 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 oPo = oPonew
 
 
-                Dim oTrans As BlockReference
+                Dim oBRef As BlockReference
 
-                oTrans = New BlockReference(oPo, bID)
-                oTrans.Rotation = dAng
-                oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-                oTrans.Layer = clayer
-                oTrans.XData = _xdata
+                oBRef = New BlockReference(oPo, bID)
+                oBRef.Rotation = dAng
+                oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+                oBRef.Layer = clayer
+                oBRef.XData = _xdata
 
-                btr.AppendEntity(oTrans)
-                tm.AddNewlyCreatedDBObject(oTrans, True)
+                btr.AppendEntity(oBRef)
+                tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
                 'fill attributes
                 Dim oBlkRec As BlockTableRecord
-                oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+                oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
                 Dim oBtrId As ObjectId
                 For Each oBtrId In oBlkRec
@@ -1335,14 +1335,14 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                         oAttDef = oBtrId.GetObject(OpenMode.ForRead)
 
                         Dim oAttRef As New AttributeReference
-                        oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                        oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                        oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                        oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                         If oAttRef.Tag = "GRIDANNOT" Then
                             oAttRef.TextString = cVal
                         End If
 
-                        oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                        oBRef.AttributeCollection.AppendAttribute(oAttRef)
                         tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                     End If
@@ -1354,18 +1354,18 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 pocol(pocol.Count - 1) = oPo
                 oPo = oPonew
 
-                oTrans = New BlockReference(oPo, bID)
-                oTrans.Rotation = dAng
-                oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-                oTrans.Layer = clayer
-                oTrans.XData = _xdata
+                oBRef = New BlockReference(oPo, bID)
+                oBRef.Rotation = dAng
+                oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+                oBRef.Layer = clayer
+                oBRef.XData = _xdata
 
-                btr.AppendEntity(oTrans)
-                tm.AddNewlyCreatedDBObject(oTrans, True)
+                btr.AppendEntity(oBRef)
+                tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
                 'fill attributes
-                oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+                oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
                 For Each oBtrId In oBlkRec
                     Dim oAttDef As AttributeDefinition
@@ -1373,14 +1373,14 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                         oAttDef = oBtrId.GetObject(OpenMode.ForRead)
 
                         Dim oAttRef As New AttributeReference
-                        oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                        oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                        oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                        oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                         If oAttRef.Tag = "GRIDANNOT" Then
                             oAttRef.TextString = cVal
                         End If
 
-                        oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                        oBRef.AttributeCollection.AppendAttribute(oAttRef)
                         tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                     End If
@@ -1410,21 +1410,21 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 pocol(0) = oPo
                 oPo = oPonew
 
-                Dim oTrans As BlockReference
+                Dim oBRef As BlockReference
 
-                oTrans = New BlockReference(oPo, bID)
-                oTrans.Rotation = dAng
-                oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-                oTrans.Layer = clayer
-                oTrans.XData = _xdata
+                oBRef = New BlockReference(oPo, bID)
+                oBRef.Rotation = dAng
+                oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+                oBRef.Layer = clayer
+                oBRef.XData = _xdata
 
-                btr.AppendEntity(oTrans)
-                tm.AddNewlyCreatedDBObject(oTrans, True)
+                btr.AppendEntity(oBRef)
+                tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
                 'fill attributes
                 Dim oBlkRec As BlockTableRecord
-                oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+                oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
                 Dim oBtrId As ObjectId
                 For Each oBtrId In oBlkRec
@@ -1433,14 +1433,14 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                         oAttDef = oBtrId.GetObject(OpenMode.ForRead)
 
                         Dim oAttRef As New AttributeReference
-                        oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                        oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                        oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                        oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                         If oAttRef.Tag = "GRIDANNOT" Then
                             oAttRef.TextString = iVal.ToString
                         End If
 
-                        oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                        oBRef.AttributeCollection.AppendAttribute(oAttRef)
                         tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                     End If
@@ -1452,18 +1452,18 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                 pocol(pocol.Count - 1) = oPo
                 oPo = oPonew
 
-                oTrans = New BlockReference(oPo, bID)
-                oTrans.Rotation = dAng
-                oTrans.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
-                oTrans.Layer = clayer
-                oTrans.XData = _xdata
+                oBRef = New BlockReference(oPo, bID)
+                oBRef.Rotation = dAng
+                oBRef.ScaleFactors = New Scale3d(Civil3DApp.g_Scale, Civil3DApp.g_Scale, Civil3DApp.g_Scale)
+                oBRef.Layer = clayer
+                oBRef.XData = _xdata
 
-                btr.AppendEntity(oTrans)
-                tm.AddNewlyCreatedDBObject(oTrans, True)
+                btr.AppendEntity(oBRef)
+                tm.AddNewlyCreatedDBObject(oBRef, True)
 
 
                 'fill attributes
-                oBlkRec = oTrans.BlockTableRecord.GetObject(OpenMode.ForRead)
+                oBlkRec = oBRef.BlockTableRecord.GetObject(OpenMode.ForRead)
 
                 For Each oBtrId In oBlkRec
                     Dim oAttDef As AttributeDefinition
@@ -1471,14 +1471,14 @@ Partial Friend Class frmVolumeSurface_GRID_Report
                         oAttDef = oBtrId.GetObject(OpenMode.ForRead)
 
                         Dim oAttRef As New AttributeReference
-                        oAttRef.SetAttributeFromBlock(oAttDef, oTrans.BlockTransform)
-                        oAttRef.Position = oAttDef.Position.TransformBy(oTrans.BlockTransform)
+                        oAttRef.SetAttributeFromBlock(oAttDef, oBRef.BlockTransform)
+                        oAttRef.Position = oAttDef.Position.TransformBy(oBRef.BlockTransform)
 
                         If oAttRef.Tag = "GRIDANNOT" Then
                             oAttRef.TextString = iVal.ToString
                         End If
 
-                        oTrans.AttributeCollection.AppendAttribute(oAttRef)
+                        oBRef.AttributeCollection.AppendAttribute(oAttRef)
                         tm.AddNewlyCreatedDBObject(oAttRef, True)
 
                     End If
