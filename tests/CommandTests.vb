@@ -2,7 +2,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Civil3D_IL_Tools_2019.RDVC3DILTools
 
-''' <summary>Issue 13: the command class in the build, behind the licence check, and its own wiring.</summary>
+''' <summary>The command class in the build, behind the licence check, and its own wiring.</summary>
 Public Class CommandTests
     Inherits DrawingTest
 

@@ -1,6 +1,6 @@
 Imports Autodesk.Civil.DatabaseServices.Styles
 
-''' <summary>Issue 2: drawing settings and style switches, the example host, and the helpers they rest on.</summary>
+''' <summary>Drawing settings and style switches, the example host, and the helpers they rest on.</summary>
 Public Class FoundationTests
     Inherits DrawingTest
 

@@ -1,7 +1,7 @@
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 9: volume reports on a grid (TIN and grid volume surfaces) and per triangle.</summary>
-Public Class Issue9Tests
+''' <summary>Volume reports on a grid (TIN and grid volume surfaces) and per triangle.</summary>
+Public Class VolumeReportTests
     Inherits DrawingTest
 
     ''' <summary>A TIN over the square (0,0)-(20,20) whose elevation is z0 + slope * (x - 10).</summary>

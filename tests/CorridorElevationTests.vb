@@ -1,7 +1,7 @@
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 11: SYVIREX_RoadElevations (CMD.ExecuteCMD and frmCorridorElevations) labels corridor elevations.</summary>
-Public Class Issue11Tests
+''' <summary>SYVIREX_RoadElevations (CMD.ExecuteCMD and frmCorridorElevations) labels corridor elevations.</summary>
+Public Class CorridorElevationTests
     Inherits DrawingTest
 
     ''' <summary>

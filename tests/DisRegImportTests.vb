@@ -1,8 +1,8 @@
 Imports System.Globalization
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 3: DIS/REG files drawn into the drawing, and a TIN surface built from them.</summary>
-Public Class Issue3Tests
+''' <summary>DIS/REG files drawn into the drawing, and a TIN surface built from them.</summary>
+Public Class DisRegImportTests
     Inherits DrawingTest
 
     ''' <summary>A REG row: code in 1-2, number in 3-10, X 11-20, Y 21-30, Z 31-40.</summary>

@@ -1,7 +1,7 @@
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 12: the support wall area (OM_ProfileViewAreas) and rail grades (OM_RailSlopUpdates).</summary>
-Public Class Issue12Tests
+''' <summary>The support wall area (OM_ProfileViewAreas) and rail grades (OM_RailSlopUpdates).</summary>
+Public Class SupportWallAndRailSlopTests
     Inherits DrawingTest
 
     Private ReadOnly a1, a2 As ObjectId

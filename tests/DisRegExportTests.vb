@@ -1,8 +1,8 @@
 Imports Autodesk.Civil.DatabaseServices
 Imports Civ = Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 4: DIS/REG export, surface to REG/DIS (SYVIREX_Surface2Dis, MAKEDIS) and point group to REG.</summary>
-Public Class Issue4Tests
+''' <summary>DIS/REG export, surface to REG/DIS (SYVIREX_Surface2Dis, MAKEDIS) and point group to REG.</summary>
+Public Class DisRegExportTests
     Inherits DrawingTest
 
     Private ReadOnly Folder As String = Path.GetDirectoryName(TempFile("i4.tmp"))

@@ -1,8 +1,8 @@
 Imports Autodesk.Civil
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 5: surface boundaries, elevation labels at surface points, points against a surface.</summary>
-Public Class Issue5Tests
+''' <summary>Surface boundaries, elevation labels at surface points, points against a surface.</summary>
+Public Class SurfaceTests
     Inherits DrawingTest
 
     ''' <summary>A TIN surface on a 5 m grid over 0..20 in X and Y, with z = 100 + x / 10.</summary>

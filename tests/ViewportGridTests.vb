@@ -1,5 +1,5 @@
-''' <summary>Issue 10: SYVIREX_ViewGridAnnot, the coordinate frame and grid of a paper-space viewport.</summary>
-Public Class Issue10Tests
+''' <summary>SYVIREX_ViewGridAnnot, the coordinate frame and grid of a paper-space viewport.</summary>
+Public Class ViewportGridTests
     Inherits DrawingTest
 
     Private Function AddViewport(center As Point3d, width As Double, height As Double, viewCenter As Point2d,

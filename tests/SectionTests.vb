@@ -1,8 +1,8 @@
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issue 8: cross-section labels and objects projected onto section views.</summary>
-Public Class Issue8Tests
+''' <summary>Cross-section labels and objects projected onto section views.</summary>
+Public Class SectionTests
     Inherits DrawingTest
 
     Private alId, profId, surfId, groupId As ObjectId

@@ -1,7 +1,7 @@
 Imports Autodesk.Civil.DatabaseServices
 
-''' <summary>Issues 7 and 12: centre-line elevations, fast profiles, polyline to profile, junctions; support wall areas and rail grades.</summary>
-Public Class Issue7Tests
+''' <summary>Centre-line elevations, fast profiles, polyline to profile and junctions.</summary>
+Public Class ProfileTests
     Inherits DrawingTest
 
     Private Shared Function Profiles(alignmentId As ObjectId) As List(Of Profile)

@@ -1,8 +1,8 @@
 Imports Autodesk.Civil.DatabaseServices
 Imports Inv = System.Globalization.CultureInfo
 
-''' <summary>Issue 6: points by station/offset, their report, rotating points, and polylines to alignments.</summary>
-Public Class Issue6Tests
+''' <summary>Points by station/offset, their report, rotating points, and polylines to alignments.</summary>
+Public Class PointTests
     Inherits DrawingTest
 
     ''' <summary>120° into the half circle, where the alignment runs at 120° from the X axis.</summary>
