@@ -1053,8 +1053,8 @@ Friend Class frmObj2Sections
                         ' elevation.
                         elevationCorrection = oPoint3df.Z
 
-                        Dim highestElevation As Double = 10000
-                        Dim lowestElevation As Double = -10000
+                        Dim lowestElevation As Double = 10000
+                        Dim highestElevation As Double = -10000
 
                         ' Get all section ropes
                         For Each id As Object In oSL.GetSectionIds
@@ -1070,11 +1070,11 @@ Friend Class frmObj2Sections
                                     dElevation = oSection.AcadObject.elevationat(offsetCorrection)
                                     elevationCorrection = dElevation
 
-                                    If highestElevation > dElevation Then
-                                        highestElevation = dElevation
-                                    End If
-                                    If lowestElevation < dElevation Then
+                                    If lowestElevation > dElevation Then
                                         lowestElevation = dElevation
+                                    End If
+                                    If highestElevation < dElevation Then
+                                        highestElevation = dElevation
                                     End If
 
                                 Catch eEx As System.Runtime.InteropServices.COMException
