@@ -203,9 +203,9 @@ Partial Public Class clsCrossSectionAnnotation
 		''code: number 1001 for ExtendedData, group codes (1000) for strings, (1004) for binary data.
 		''Extended Data(xdata): the RegApp / AppID (regapp) name
 		''Create a new result buffer, containing the Extended Data for the point.
-		oRb.Add(New TypedValue(1001, "RDVSECELEV"))
+		oRb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVSECELEV"))
 		' Entry order matters because DeleteByXData reads the handle at index 1.
-		oRb.Add(New TypedValue(1000, oSecView.Handle.ToString))
+		oRb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, oSecView.Handle.ToString))
 
 		''look for top pave
 		For il = 0 To SubAss.Links.Count - 1
@@ -659,9 +659,9 @@ Partial Public Class clsCrossSectionAnnotation
 		''code: number 1001 for ExtendedData, group codes (1000) for strings, (1004) for binary data.
 		''Extended Data(xdata): the RegApp / AppID (regapp) name
 		''Create a new result buffer, containing the Extended Data for the point.
-		oRb.Add(New TypedValue(1001, "RDVSECELEV"))
+		oRb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVSECELEV"))
 		' Entry order matters because DeleteByXData reads the handle at index 1.
-		oRb.Add(New TypedValue(1000, oSecView.Handle.ToString))
+		oRb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, oSecView.Handle.ToString))
 
 
 		''look for datum

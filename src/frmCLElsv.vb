@@ -198,8 +198,8 @@ NextAlignment:
         WriteRegApp("RDVLSELEV")
         ' DeleteByXData reads XData(1) as the alignment name, so the app name must stay first and
         ' the name second.
-        Call rb.Add(New TypedValue(1001, "RDVLSELEV"))
-		Call rb.Add(New TypedValue(1000, cAxName))
+        Call rb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVLSELEV"))
+		Call rb.Add(New TypedValue(DxfCode.ExtendedDataAsciiString, cAxName))
 
 
         ' Create an Alignment
@@ -286,7 +286,7 @@ NextStation:
 		Try
 			Dim typedValue(1) As TypedValue
 			typedValue(0) = New TypedValue(DxfCode.Start, "TEXT")
-			typedValue(1) = New TypedValue(1001, "RDVLSELEV")
+			typedValue(1) = New TypedValue(DxfCode.ExtendedDataRegAppName, "RDVLSELEV")
 			
 			Dim filter As New SelectionFilter(typedValue)
 			Dim rs As PromptSelectionResult = Core.Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(filter)
