@@ -96,22 +96,22 @@ Module AcadUtilsFunctions
         Return dRad * 180 / (Math.Atan(1) * 4)
     End Function
     Public Function dPi_val() As Double
-        Return ((Math.Atan(1) * 4))
+        Return Math.Atan(1) * 4
     End Function
     ''' <summary>
     ''' Same value as dPi_val.
     ''' </summary>
     Public Function d1Pi_val() As Double
-        Return ((Math.Atan(1) * 4))
+        Return Math.Atan(1) * 4
     End Function
     Public Function d2Pi_val() As Double
-        Return ((Math.Atan(1) * 8))
+        Return Math.Atan(1) * 8
     End Function
     ''' <summary>
     ''' π/2, about 1.5708.
     ''' </summary>
     Public Function d05Pi_val() As Double
-        Return ((Math.Atan(1) * 4) / 2)
+        Return (Math.Atan(1) * 4) / 2
     End Function
     ''' <summary>
     ''' The new layer is a copy of the record of the layer the entity oId sits on, so only the name
